@@ -1,0 +1,48 @@
+Imports System.Windows.Forms
+Imports AltaVel.modFunctions
+
+Public Class frmReportDetails
+	Inherits System.Windows.Forms.Form
+	''' <summary>
+	''' Must be set before the form is shown, because Load reads it.
+	''' </summary>
+	Public mintSpamReportID As Integer
+
+#Region " Windows Form Designer generated code "
+
+    Private Sub frmReportDetails_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim objOptOutNotifier As New OptOutNotifier.OptOutNotifier
+        Dim objSpam As New DataSet
+
+        ' The report text is the first column of the first row of the first table. A failed call
+        ' or an empty result throws here, and the user only sees the retry message.
+        Try
+            'get the report details
+            objSpam = objOptOutNotifier.getSpamReport(mintSpamReportID)
+            'place the data in the rich textbox
+            rchSpamReport.Text = objSpam.Tables(0).Rows(0).Item(0)
+        Catch myException As Exception
+            MsgBox("Unable to retrieve data at this time.  Please try again later")
+            DebugWriter("Error frmReportDetails_Load", myException.ToString)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' This function provides the information to open the Web Site stored in the SpamReportDetails
+    ''' record when a user clicks on the link provided.  The link is opened in his or her default web browser.
+    ''' </summary>
+    ''' <param name="e">LinkClickedEventArgs provides information for the LinkClicked event.</param>
+    Private Sub rchSpamReport_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles rchSpamReport.LinkClicked
+        Try
+            ' Hands the link text to the shell, which opens it in the default browser. A failure
+            ' is only logged.
+            System.Diagnostics.Process.Start(e.LinkText)
+        Catch myException As Exception
+            DebugWriter("Error frmReportDetails_rchSpamReport_LinkClicked", myException.ToString)
+        End Try
+
+    End Sub
+
+#End Region
+
+End Class
