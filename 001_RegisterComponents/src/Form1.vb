@@ -28,7 +28,7 @@ Module modRegister
         ' InStrRev gives 0 when there is no backslash; otherwise the path is cut after the last
         ' one, keeping the trailing backslash so a file name can be appended, e.g.
         ' "C:\Setup\Reg.exe" gives "C:\Setup\".
-        i = InStrRev(sPath, "\")
+        i = InStrRev(sPath, System.IO.Path.DirectorySeparatorChar)
         If i > 0 Then
             Return Left(sPath, i)
         Else

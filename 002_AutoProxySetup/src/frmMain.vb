@@ -61,7 +61,7 @@ Public Class frmMain
         Try
             ' Open the Key from the Registry.
             objSubKey = Microsoft.Win32.Registry.CurrentUser
-            objSubKey = objSubKey.OpenSubKey("Software\\SellaRa", True)
+            objSubKey = objSubKey.OpenSubKey("Software\SellaRa", True)
             ' If the key is not present, no value has been stored yet.
             If objSubKey Is Nothing Then Return Nothing
             ' If getValue returns nothing, the key value is not present.

@@ -37,7 +37,7 @@ Module modFunctions
     Public Function getRegSetting(ByVal strSubKey As String)
         Try
             Dim myKey As RegistryKey = Registry.CurrentUser
-            myKey = myKey.OpenSubKey("Software\\SellaRa", True)
+            myKey = myKey.OpenSubKey("Software\SellaRa", True)
             Dim objReg = myKey.GetValue(strSubKey)
             getRegSetting = objReg
         Catch ex As Exception
@@ -57,7 +57,7 @@ Module modFunctions
         Try
             objAssembly = System.Reflection.Assembly.GetExecutingAssembly()
             strPath = objAssembly.Location
-            lngRtn = InStrRev(strPath, "\")
+            lngRtn = InStrRev(strPath, Path.DirectorySeparatorChar)
             If lngRtn > 0 Then
                 getExePath = Left(strPath, lngRtn)
             Else

@@ -1,0 +1,140 @@
+' Helpers for the AltaVel tests: the settings, the dialogs the forms open, the service stand-in.
+Imports System.Configuration
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports Microsoft.Win32
+
+Public Module Support
+
+    ' Under Mono a read through "Software\\SellaRa" (as getRegSetting reads) sees the values that
+    ' were there when the process first opened it, not what saveRegSetting wrote since (see the
+    ' report on issue 4). Seed writes both ways, so the code reads what a test sets, and Stored
+    ' reads what the code saved.
+    Public Sub Seed(ByVal strName As String, ByVal strValue As Object)
+        Registry.CurrentUser.CreateSubKey("Software").CreateSubKey("SellaRa").SetValue(strName, strValue)
+        Registry.CurrentUser.OpenSubKey("Software\\SellaRa", True).SetValue(strName, strValue)
+    End Sub
+
+    Public Function Stored(ByVal strName As String) As Object
+        Return Registry.CurrentUser.OpenSubKey("Software").OpenSubKey("SellaRa").GetValue(strName)
+    End Function
+
+    ''' <summary>Lets the forms handle their pending messages for a while.</summary>
+    Public Sub Pump(Optional ByVal intMs As Integer = 200)
+        Dim dtEnd As Date = Now.AddMilliseconds(intMs)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop While Now < dtEnd
+    End Sub
+
+    Public Function Find(Of T As Control)(ByVal frm As Control, ByVal strName As String) As T
+        Return CType(frm.Controls.Find(strName, True)(0), T)
+    End Function
+
+    Public Function Click(ByVal frm As Control, ByVal strName As String) As Control
+        Dim cmd As Button = Find(Of Button)(frm, strName)
+        cmd.PerformClick()
+        Return cmd
+    End Function
+
+    ''' <summary>AltaVel's modFunctions module (Friend).</summary>
+    Public Function ModFunctions() As Type
+        Return GetType(AltaVel.frmMain).Assembly.GetType("AltaVel.modFunctions")
+    End Function
+
+    Public ReadOnly Property ExeFolder() As String
+        Get
+            Return Path.GetDirectoryName(GetType(AltaVel.frmMain).Assembly.Location)
+        End Get
+    End Property
+
+    ' ---- the opt-out service stand-in, started once from dist/ on a free loopback port ----
+
+    Private mstrServiceUrl As String
+
+    Public Function ServiceUrl() As String
+        If mstrServiceUrl Is Nothing Then
+            Dim l As New TcpListener(IPAddress.Loopback, 0)
+            l.Start()
+            Dim intPort As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
+            l.Stop()
+            Dim strExe As String = Path.GetFullPath(Path.Combine(ExeFolder, "..", "..", "..", "dist", "OptOutService.exe"))
+            Dim objProcess As Process = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ " & intPort) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() objProcess.Kill()
+            objProcess.StandardOutput.ReadLine()
+            mstrServiceUrl = "http://127.0.0.1:" & intPort & "/gateway/optoutnotifier.asmx"
+        End If
+        Return mstrServiceUrl
+    End Function
+
+    ''' <summary>
+    ''' Points the proxy (which reads the appSettings key when it is made) at strUrl, as AltaVel's
+    ''' App.config does; the test process has no such file of its own.
+    ''' </summary>
+    Public Sub UseService(ByVal strUrl As String)
+        Dim f As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance
+        Dim objSystem As Object = GetType(ConfigurationManager).GetField("configSystem", f).GetValue(Nothing)
+        If objSystem Is Nothing Then
+            Dim x As Object = ConfigurationManager.AppSettings
+            objSystem = GetType(ConfigurationManager).GetField("configSystem", f).GetValue(Nothing)
+        End If
+        Dim cfg As Configuration = CType(objSystem.GetType().GetField("cfg", f).GetValue(objSystem), Configuration)
+        cfg.AppSettings.Settings.Remove("TormeFen.OptOutServices.OptOutNotifier")
+        cfg.AppSettings.Settings.Add("TormeFen.OptOutServices.OptOutNotifier", strUrl)
+    End Sub
+
+    ''' <summary>A loopback address where nothing listens: the service is down.</summary>
+    Public Const DownUrl As String = "http://127.0.0.1:9/gateway/optoutnotifier.asmx"
+
+End Module
+
+''' <summary>
+''' Answers the modal dialogs a form opens while it is alive: each message box is recorded in
+''' Messages and answered Yes (or OK); each other dialog gets the next of the answers given.
+''' </summary>
+Public Class Dialogs
+    Implements IDisposable
+
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly colAnswers As New Queue(Of Action(Of Form))
+    Private ReadOnly colAnswered As New HashSet(Of Form)
+    Private WithEvents tmrWatch As New Timer With {.Interval = 50}
+
+    Public Sub New(ByVal ParamArray answers() As Action(Of Form))
+        For Each a As Action(Of Form) In answers
+            colAnswers.Enqueue(a)
+        Next
+        tmrWatch.Start()
+    End Sub
+
+    ''' <summary>An answer for frmAddEditWhitelist: types strText and presses OK.</summary>
+    Public Shared Function Typing(ByVal strText As String) As Action(Of Form)
+        Return Sub(frm As Form)
+                   Find(Of TextBox)(frm, "txtEmail").Text = strText
+                   Click(frm, "cmdOK")
+               End Sub
+    End Function
+
+    Private Sub tmrWatch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrWatch.Tick
+        For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If frm.Modal AndAlso frm.Visible AndAlso colAnswered.Add(frm) Then
+                If frm.GetType().Name = "MessageBoxForm" Then
+                    Messages.Add(CStr(frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
+                    frm.DialogResult = DialogResult.Yes
+                ElseIf colAnswers.Count > 0 Then
+                    colAnswers.Dequeue()(frm)
+                Else
+                    colAnswered.Remove(frm)
+                End If
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        tmrWatch.Stop()
+        tmrWatch.Dispose()
+    End Sub
+End Class
