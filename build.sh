@@ -16,6 +16,7 @@ projects=(
   stubs/Outlook9/Outlook9.vbproj
   stubs/Redemption/Redemption.vbproj
   stubs/DWUpdateServiceLib/DWUpdateServiceLib.vbproj
+  stubs/OutlookHost/OutlookHost.vbproj
   001_RegisterComponents/src/RegisterComponents.vbproj
   002_AutoProxySetup/src/AutoProxySetup.vbproj
   stubs/AlertPOP/AlertPOP.vbproj
@@ -28,6 +29,9 @@ projects=(
 for p in "${projects[@]}"; do
   dotnet build "$p" -nologo -v q -clp:ErrorsOnly\;NoSummary -o "$dist"
 done
+# Native stand-ins for AltaVel's Windows DLLs: Mono finds lib<name>.so beside the program.
+gcc -shared -fPIC -O2 -o "$dist/libwininet.so" stubs/wininet/wininet.c
+gcc -shared -fPIC -O2 -pthread -o "$dist/libExpressHook.so" stubs/ExpressHook/ExpressHook.c
 
 [ "${1:-}" = test ] || exit 0
 
@@ -36,6 +40,7 @@ tests=(
   tests/RegisterComponents.Tests/RegisterComponents.Tests.vbproj
   tests/AutoProxySetup.Tests/AutoProxySetup.Tests.vbproj
   tests/ANSMTPLib.Tests/ANSMTPLib.Tests.csproj
+  tests/AltaVel.Tests/AltaVel.Tests.vbproj
 )
 passed=0; failed=0
 export HOME=$(mktemp -d)   # a throwaway registry under $HOME/.mono

@@ -4,7 +4,7 @@ Imports System.Math
 Imports System.Text
 Imports System.IO
 Imports System.Net.Dns
-Imports AltaVel.OptOutNotifier
+Imports AltaVel.OptOutServices
 Imports System.Windows.Forms
 Public Class EmailProcessor
 
@@ -14,7 +14,7 @@ Public Class EmailProcessor
     Public objForm As frmMain
     Private aryBadURL As New ArrayList
     Private dstOptOut As New DataSet
-    Private objOpt As New OptOutNotifier.OptOutNotifier
+    Private objOpt As New OptOutServices.OptOutNotifier
     Private mintViolationToProcessID As Integer
     Private bolOptOutPosted As Boolean
 

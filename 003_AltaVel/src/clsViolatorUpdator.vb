@@ -24,7 +24,7 @@ Public Class clsViolatorUpdator
                 Me.CallBackMethod(dstNew)
             Else
                 DebugWriter("updateURIList", "Updating with new data")
-                Dim reportingAgent As New OptOutNotifier.OptOutNotifier
+                Dim reportingAgent As New OptOutServices.OptOutNotifier
                 If getRegSetting("URIUpdateDate") = "" Then
                     DebugWriter("updateURIList", "Never Updated")
                     ' No usable update date, so a fixed early date is sent instead of the stored
@@ -157,7 +157,7 @@ Public Class clsViolatorUpdator
             Application.DoEvents()
             If getRegSetting("URIUpdateDate") <> Now.ToShortDateString Then
                 DebugWriter("updateURIList", "Updating with new data")
-                Dim reportingAgent As New OptOutNotifier.OptOutNotifier
+                Dim reportingAgent As New OptOutServices.OptOutNotifier
                 If getRegSetting("URIUpdateDate") = "" Then
                     DebugWriter("updateURIList", "Never Updated")
                     dtLastUpdateDate = CDate("1/1/00")

@@ -43,7 +43,7 @@ Public Class frmRegister
             Cursor = Cursors.WaitCursor
             lblStatus.Text = "Contacting Registration Server.  Please wait..."
 
-            Dim objRegistrarClient As New OptOutNotifier.OptOutNotifier
+            Dim objRegistrarClient As New OptOutServices.OptOutNotifier
 
             Dim sRetVal As String = objRegistrarClient.registerNowByMemberIDWithLeadSource(txtEmail.Text, txtPassword.Text, strComputername, trialSource)
 

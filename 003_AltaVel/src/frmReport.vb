@@ -1,7 +1,7 @@
 Option Explicit On
 
 Imports AltaVel.modFunctions
-Imports AltaVel.OptOutNotifier
+Imports AltaVel.OptOutServices
 
 
 Public Class frmReport
@@ -65,7 +65,7 @@ Public Class frmReport
 
     Private Sub cmdBuildReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBuildReport.Click
 
-        Dim olpOptOutNotifier As New OptOutNotifier.OptOutNotifier
+        Dim olpOptOutNotifier As New OptOutServices.OptOutNotifier
         Dim dstReport As New DataSet
         Dim frmX As New frmWorking
         Dim dvrRecord As DataRow

@@ -11,7 +11,7 @@ Public Class frmReportDetails
 #Region " Windows Form Designer generated code "
 
     Private Sub frmReportDetails_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim objOptOutNotifier As New OptOutNotifier.OptOutNotifier
+        Dim objOptOutNotifier As New OptOutServices.OptOutNotifier
         Dim objSpam As New DataSet
 
         ' The report text is the first column of the first row of the first table. A failed call

@@ -132,7 +132,7 @@ Public Class frmSafeList
             ' Cleared first so that loading again does not duplicate entries.
             lstWhiteList.Items.Clear()
 
-            strWhiteList = getRegSetting("Whitelist")
+            strWhiteList = getRegSetting("WhiteList")
 
             ' Splitting an empty string gives one empty element, which would show as a blank
             ' entry.

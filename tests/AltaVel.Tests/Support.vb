@@ -8,13 +8,8 @@ Imports Microsoft.Win32
 
 Public Module Support
 
-    ' Under Mono a read through "Software\\SellaRa" (as getRegSetting reads) sees the values that
-    ' were there when the process first opened it, not what saveRegSetting wrote since (see the
-    ' report on issue 4). Seed writes both ways, so the code reads what a test sets, and Stored
-    ' reads what the code saved.
     Public Sub Seed(ByVal strName As String, ByVal strValue As Object)
         Registry.CurrentUser.CreateSubKey("Software").CreateSubKey("SellaRa").SetValue(strName, strValue)
-        Registry.CurrentUser.OpenSubKey("Software\\SellaRa", True).SetValue(strName, strValue)
     End Sub
 
     Public Function Stored(ByVal strName As String) As Object
@@ -72,18 +67,24 @@ Public Module Support
 
     ''' <summary>
     ''' Points the proxy (which reads the appSettings key when it is made) at strUrl, as AltaVel's
-    ''' App.config does; the test process has no such file of its own.
+    ''' App.config does; the test process has no such file of its own. Under Mono the first proxy
+    ''' hands configuration to System.Web, which keeps one appSettings collection from then on.
     ''' </summary>
     Public Sub UseService(ByVal strUrl As String)
-        Dim f As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance
-        Dim objSystem As Object = GetType(ConfigurationManager).GetField("configSystem", f).GetValue(Nothing)
-        If objSystem Is Nothing Then
-            Dim x As Object = ConfigurationManager.AppSettings
-            objSystem = GetType(ConfigurationManager).GetField("configSystem", f).GetValue(Nothing)
-        End If
-        Dim cfg As Configuration = CType(objSystem.GetType().GetField("cfg", f).GetValue(objSystem), Configuration)
-        cfg.AppSettings.Settings.Remove("TormeFen.OptOutServices.OptOutNotifier")
-        cfg.AppSettings.Settings.Add("TormeFen.OptOutServices.OptOutNotifier", strUrl)
+        mbolServiceSet = True
+        Dim objProxy As New AltaVel.OptOutServices.OptOutNotifier
+#Disable Warning BC40000
+        Dim colSettings As Specialized.NameValueCollection = ConfigurationSettings.AppSettings
+#Enable Warning BC40000
+        GetType(Specialized.NameObjectCollectionBase).GetProperty("IsReadOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(colSettings, False)
+        colSettings.Set("TormeFen.OptOutServices.OptOutNotifier", strUrl)
+    End Sub
+
+    Private mbolServiceSet As Boolean
+
+    ''' <summary>Keeps the proxy off its built-in address when a test has not pointed it yet.</summary>
+    Public Sub KeepServiceLocal()
+        If Not mbolServiceSet Then UseService(DownUrl)
     End Sub
 
     ''' <summary>A loopback address where nothing listens: the service is down.</summary>

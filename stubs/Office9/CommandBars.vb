@@ -1,0 +1,472 @@
+' Stand-in for the Office 2000 type library (Office9): the command bars an Office host shows and
+' the add-ins it lists (COMAddIns). The objects hold their state; OutlookHost draws each bar of
+' its explorer as a tool strip and calls Execute when a button is clicked (a toolbar click, or
+' its "click <caption>" command). Bars not added as Temporary are kept from one session to the
+' next, as Office keeps them (in the file the host names; their controls are not kept).
+Imports System
+Imports System.Collections
+Imports System.Collections.Generic
+Imports System.Drawing
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+
+Public Enum MsoControlType
+    msoControlCustom = 0
+    msoControlButton = 1
+    msoControlEdit = 2
+    msoControlDropdown = 3
+    msoControlComboBox = 4
+    msoControlPopup = 10
+End Enum
+
+Public Enum MsoButtonStyle
+    msoButtonAutomatic = 0
+    msoButtonIcon = 1
+    msoButtonCaption = 2
+    msoButtonIconAndCaption = 3
+End Enum
+
+Public Enum MsoBarPosition
+    msoBarLeft = 0
+    msoBarTop = 1
+    msoBarRight = 2
+    msoBarBottom = 3
+    msoBarFloating = 4
+    msoBarPopup = 5
+End Enum
+
+''' <summary>The command bars of one window (an explorer).</summary>
+Public Class CommandBars
+    Implements IEnumerable
+
+    ''' <summary>Host side: goes up on every change of any bar or control, so the host redraws.</summary>
+    Public Shared Changes As Integer
+    Private ReadOnly m_bars As New List(Of CommandBar)
+    Private ReadOnly m_file As String
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>Host side: the bars kept in this file come back; later changes are saved to it.</summary>
+    Public Sub New(ByVal keepFile As String)
+        m_file = keepFile
+        If Not File.Exists(m_file) Then Return
+        For Each line As String In File.ReadAllLines(m_file)
+            Dim parts As String() = line.Split(ControlChars.Tab)
+            If parts.Length < 3 Then Continue For
+            Dim bar As New CommandBar(Me)
+            bar.Load(parts(0), parts(1) = "True", CType(CInt(parts(2)), MsoBarPosition))
+            m_bars.Add(bar)
+        Next
+    End Sub
+
+    ''' <summary>Writes the bars that are not temporary to the keep file.</summary>
+    Friend Sub Save()
+        If m_file Is Nothing Then Return
+        Dim lines As New List(Of String)
+        SyncLock m_bars
+            For Each bar As CommandBar In m_bars
+                If bar.Kept Then lines.Add(bar.Name & ControlChars.Tab & bar.Visible.ToString() & ControlChars.Tab & CInt(bar.Position).ToString())
+            Next
+        End SyncLock
+        File.WriteAllLines(m_file, lines.ToArray())
+    End Sub
+
+    Friend Shared Sub Changed()
+        Interlocked.Increment(Changes)
+    End Sub
+
+    Public Function Add(Optional ByVal Name As Object = Nothing, Optional ByVal Position As Object = Nothing, Optional ByVal MenuBar As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBar
+        Dim bar As New CommandBar(Me)
+        If Name IsNot Nothing AndAlso Not TypeOf Name Is Reflection.Missing Then bar.Name = CStr(Name)
+        If Position IsNot Nothing AndAlso Not TypeOf Position Is Reflection.Missing Then bar.Position = CType(CInt(Position), MsoBarPosition)
+        bar.Kept = Temporary Is Nothing OrElse TypeOf Temporary Is Reflection.Missing OrElse Not CBool(Temporary)
+        SyncLock m_bars
+            m_bars.Add(bar)
+        End SyncLock
+        Save()
+        Changed()
+        Return bar
+    End Function
+
+    ''' <summary>By name (any case) or by position from 1; an unknown bar throws, as Office does.</summary>
+    Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBar
+        Get
+            SyncLock m_bars
+                If TypeOf Index Is String Then
+                    For Each bar As CommandBar In m_bars
+                        If String.Equals(bar.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return bar
+                    Next
+                    Throw New ArgumentException("Invalid procedure call or argument: no command bar '" & CStr(Index) & "'")
+                End If
+                Return m_bars(CInt(Index) - 1)
+            End SyncLock
+        End Get
+    End Property
+
+    Public ReadOnly Property Count() As Integer
+        Get
+            SyncLock m_bars
+                Return m_bars.Count
+            End SyncLock
+        End Get
+    End Property
+
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        SyncLock m_bars
+            Return New List(Of CommandBar)(m_bars).GetEnumerator()
+        End SyncLock
+    End Function
+
+    Friend Sub Remove(ByVal bar As CommandBar)
+        SyncLock m_bars
+            m_bars.Remove(bar)
+        End SyncLock
+        Save()
+        Changed()
+    End Sub
+End Class
+
+Public Class CommandBar
+    Private ReadOnly m_parent As CommandBars
+    Private m_name As String = ""
+    Private m_visible As Boolean = True
+    Private m_enabled As Boolean = True
+    Private m_position As MsoBarPosition = MsoBarPosition.msoBarTop
+    Private ReadOnly m_controls As CommandBarControls
+
+    ''' <summary>Not temporary: kept from one session to the next.</summary>
+    Friend Kept As Boolean
+
+    Friend Sub New(ByVal parent As CommandBars)
+        m_parent = parent
+        m_controls = New CommandBarControls(Me)
+    End Sub
+
+    Friend Sub Load(ByVal name As String, ByVal visible As Boolean, ByVal position As MsoBarPosition)
+        m_name = name
+        m_visible = visible
+        m_position = position
+        Kept = True
+    End Sub
+
+    Private Sub Changed()
+        m_parent.Save()
+        CommandBars.Changed()
+    End Sub
+
+    Public Property Name() As String
+        Get
+            Return m_name
+        End Get
+        Set(ByVal value As String)
+            m_name = value : Changed()
+        End Set
+    End Property
+
+    Public Property Visible() As Boolean
+        Get
+            Return m_visible
+        End Get
+        Set(ByVal value As Boolean)
+            m_visible = value : Changed()
+        End Set
+    End Property
+
+    Public Property Enabled() As Boolean
+        Get
+            Return m_enabled
+        End Get
+        Set(ByVal value As Boolean)
+            m_enabled = value : Changed()
+        End Set
+    End Property
+
+    Public Property Position() As MsoBarPosition
+        Get
+            Return m_position
+        End Get
+        Set(ByVal value As MsoBarPosition)
+            m_position = value : Changed()
+        End Set
+    End Property
+
+    Public ReadOnly Property Controls() As CommandBarControls
+        Get
+            Return m_controls
+        End Get
+    End Property
+
+    Public Sub Delete()
+        m_parent.Remove(Me)
+    End Sub
+End Class
+
+''' <summary>The controls of a bar or of a popup.</summary>
+Public Class CommandBarControls
+    Implements IEnumerable
+
+    Private ReadOnly m_owner As Object
+    Private ReadOnly m_items As New List(Of CommandBarControl)
+
+    Friend Sub New(ByVal owner As Object)
+        m_owner = owner
+    End Sub
+
+    Public Function Add(Optional ByVal Type As Object = Nothing, Optional ByVal Id As Object = Nothing, Optional ByVal Parameter As Object = Nothing, Optional ByVal Before As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBarControl
+        Dim ctl As CommandBarControl
+        If Type IsNot Nothing AndAlso Not TypeOf Type Is Reflection.Missing AndAlso CInt(Type) = MsoControlType.msoControlPopup Then
+            ctl = New CommandBarPopup()
+        Else
+            ctl = New CommandBarButton()
+        End If
+        ctl.m_parent = Me
+        If Parameter IsNot Nothing AndAlso Not TypeOf Parameter Is Reflection.Missing Then ctl.Parameter = CStr(Parameter)
+        SyncLock m_items
+            If Before IsNot Nothing AndAlso Not TypeOf Before Is Reflection.Missing Then
+                m_items.Insert(Math.Min(Math.Max(CInt(Before) - 1, 0), m_items.Count), ctl)
+            Else
+                m_items.Add(ctl)
+            End If
+        End SyncLock
+        CommandBars.Changed()
+        Return ctl
+    End Function
+
+    Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBarControl
+        Get
+            SyncLock m_items
+                If TypeOf Index Is String Then
+                    For Each ctl As CommandBarControl In m_items
+                        If String.Equals(ctl.Caption, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return ctl
+                    Next
+                    Throw New ArgumentException("Invalid procedure call or argument: no control '" & CStr(Index) & "'")
+                End If
+                Return m_items(CInt(Index) - 1)
+            End SyncLock
+        End Get
+    End Property
+
+    Public ReadOnly Property Count() As Integer
+        Get
+            SyncLock m_items
+                Return m_items.Count
+            End SyncLock
+        End Get
+    End Property
+
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        SyncLock m_items
+            Return New List(Of CommandBarControl)(m_items).GetEnumerator()
+        End SyncLock
+    End Function
+
+    Friend Sub Remove(ByVal ctl As CommandBarControl)
+        SyncLock m_items
+            m_items.Remove(ctl)
+        End SyncLock
+        CommandBars.Changed()
+    End Sub
+End Class
+
+''' <summary>What buttons and popups share.</summary>
+Public MustInherit Class CommandBarControl
+    Friend m_parent As CommandBarControls
+    Private m_caption As String = ""
+    Private m_enabled As Boolean = True
+    Private m_visible As Boolean = True
+    Private m_beginGroup As Boolean
+    Private m_tooltip As String = ""
+
+    Public Property Caption() As String
+        Get
+            Return m_caption
+        End Get
+        Set(ByVal value As String)
+            m_caption = value : CommandBars.Changed()
+        End Set
+    End Property
+
+    Public Property Enabled() As Boolean
+        Get
+            Return m_enabled
+        End Get
+        Set(ByVal value As Boolean)
+            m_enabled = value : CommandBars.Changed()
+        End Set
+    End Property
+
+    Public Property Visible() As Boolean
+        Get
+            Return m_visible
+        End Get
+        Set(ByVal value As Boolean)
+            m_visible = value : CommandBars.Changed()
+        End Set
+    End Property
+
+    Public Property BeginGroup() As Boolean
+        Get
+            Return m_beginGroup
+        End Get
+        Set(ByVal value As Boolean)
+            m_beginGroup = value : CommandBars.Changed()
+        End Set
+    End Property
+
+    Public Property TooltipText() As String
+        Get
+            Return m_tooltip
+        End Get
+        Set(ByVal value As String)
+            m_tooltip = value : CommandBars.Changed()
+        End Set
+    End Property
+
+    Public Property Tag As String = ""
+    Public Property Parameter As String = ""
+    Public Property OnAction As String = ""
+
+    Public Sub Delete(Optional ByVal Temporary As Object = Nothing)
+        If m_parent IsNot Nothing Then m_parent.Remove(Me)
+    End Sub
+
+    ''' <summary>Runs the control as a click would.</summary>
+    Public MustOverride Sub Execute()
+End Class
+
+Public Delegate Sub _CommandBarButtonEvents_ClickEventHandler(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+
+Public Class CommandBarButton
+    Inherits CommandBarControl
+
+    Private m_style As MsoButtonStyle = MsoButtonStyle.msoButtonAutomatic
+    Private m_face As Image
+
+    Public Event Click As _CommandBarButtonEvents_ClickEventHandler
+
+    Public Property Style() As MsoButtonStyle
+        Get
+            Return m_style
+        End Get
+        Set(ByVal value As MsoButtonStyle)
+            m_style = value : CommandBars.Changed()
+        End Set
+    End Property
+
+    Public Property FaceId As Integer
+
+    ''' <summary>Host side: the face pasted from the clipboard, or Nothing.</summary>
+    Public ReadOnly Property FaceImage() As Image
+        Get
+            Return m_face
+        End Get
+    End Property
+
+    ''' <summary>Takes the button's face from the image on the clipboard.</summary>
+    Public Sub PasteFace()
+        Dim img As Image = Nothing
+        Try
+            img = Clipboard.GetImage()
+        Catch
+        End Try
+        If img Is Nothing Then Throw New InvalidOperationException("PasteFace: no picture on the clipboard")
+        m_face = img
+        CommandBars.Changed()
+    End Sub
+
+    Public Overrides Sub Execute()
+        Dim cancel As Boolean = False
+        RaiseEvent Click(Me, cancel)
+    End Sub
+End Class
+
+Public Class CommandBarPopup
+    Inherits CommandBarControl
+
+    Private ReadOnly m_controls As New CommandBarControls(Me)
+
+    Public ReadOnly Property Controls() As CommandBarControls
+        Get
+            Return m_controls
+        End Get
+    End Property
+
+    Public Overrides Sub Execute()
+    End Sub
+End Class
+
+''' <summary>The COM add-ins the host has loaded.</summary>
+Public Class COMAddIns
+    Implements IEnumerable
+
+    Private ReadOnly m_items As New List(Of COMAddIn)
+
+    ''' <summary>By ProgID (any case) or by position from 1.</summary>
+    Default Public ReadOnly Property Item(ByVal Index As Object) As COMAddIn
+        Get
+            SyncLock m_items
+                If TypeOf Index Is String Then
+                    For Each a As COMAddIn In m_items
+                        If String.Equals(a.ProgID, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return a
+                    Next
+                    Throw New ArgumentException("Invalid procedure call or argument: no add-in '" & CStr(Index) & "'")
+                End If
+                Return m_items(CInt(Index) - 1)
+            End SyncLock
+        End Get
+    End Property
+
+    Public ReadOnly Property Count() As Integer
+        Get
+            SyncLock m_items
+                Return m_items.Count
+            End SyncLock
+        End Get
+    End Property
+
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        SyncLock m_items
+            Return New List(Of COMAddIn)(m_items).GetEnumerator()
+        End SyncLock
+    End Function
+
+    ''' <summary>Host side: lists an add-in the host is loading, and returns its entry.</summary>
+    Public Function Register(ByVal ProgID As String, ByVal Guid As String, ByVal Description As String) As COMAddIn
+        Dim a As New COMAddIn(ProgID, Guid, Description)
+        SyncLock m_items
+            m_items.Add(a)
+        End SyncLock
+        Return a
+    End Function
+End Class
+
+''' <summary>One loaded add-in; also what the host passes to OnConnection as AddInInst.</summary>
+Public Class COMAddIn
+    Private ReadOnly m_progId As String
+    Private ReadOnly m_guid As String
+
+    Friend Sub New(ByVal progId As String, ByVal guid As String, ByVal description As String)
+        m_progId = progId
+        m_guid = guid
+        Me.Description = description
+    End Sub
+
+    Public ReadOnly Property ProgID() As String
+        Get
+            Return m_progId
+        End Get
+    End Property
+
+    Public ReadOnly Property Guid() As String
+        Get
+            Return m_guid
+        End Get
+    End Property
+
+    Public Property Description As String
+    Public Property Connect As Boolean
+    ''' <summary>What the add-in publishes for outside code.</summary>
+    Public Property [Object] As Object
+End Class
