@@ -25,6 +25,7 @@ projects=(
   stubs/ANSMTP/ANSMTP.csproj
   004_ANSMTPLib/example/ANSMTPExample.csproj
   003_AltaVel/src/AltaVel.vbproj
+  005_TormeFen/src/TormeFen.vbproj
 )
 for p in "${projects[@]}"; do
   dotnet build "$p" -nologo -v q -clp:ErrorsOnly\;NoSummary -o "$dist"
@@ -41,6 +42,7 @@ tests=(
   tests/AutoProxySetup.Tests/AutoProxySetup.Tests.vbproj
   tests/ANSMTPLib.Tests/ANSMTPLib.Tests.csproj
   tests/AltaVel.Tests/AltaVel.Tests.vbproj
+  tests/TormeFen.Tests/TormeFen.Tests.vbproj
 )
 passed=0; failed=0
 export HOME=$(mktemp -d)   # a throwaway registry under $HOME/.mono

@@ -342,7 +342,7 @@ Public Class Cleanser
 
                 cleanseData()
 
-                Marshal.ReleaseComObject(mobjDefaultFolder)
+                If Marshal.IsComObject(mobjDefaultFolder) Then Marshal.ReleaseComObject(mobjDefaultFolder)
             Else
                 ' Entries are separated by "~" and fields within an entry by "^". Field 1 is the
                 ' folder ID.
@@ -357,7 +357,7 @@ Public Class Cleanser
                         mobjDefaultFolder = objNamespace.GetDefaultFolder(6)
                     End Try
                     cleanseData()
-                    Marshal.ReleaseComObject(mobjDefaultFolder)
+                    If Marshal.IsComObject(mobjDefaultFolder) Then Marshal.ReleaseComObject(mobjDefaultFolder)
 
                 Next lngCnt
             End If
@@ -367,7 +367,7 @@ Public Class Cleanser
 
             End If
         Catch ex As Exception
-            Marshal.ReleaseComObject(mobjDefaultFolder)
+            If Marshal.IsComObject(mobjDefaultFolder) Then Marshal.ReleaseComObject(mobjDefaultFolder)
             Debug.WriteLine("Multi Process : " + ex.ToString)
             DebugWriter("Error Cleanser_mutliProcess", ex.ToString)
         End Try
@@ -405,7 +405,7 @@ Public Class Cleanser
         Try
             Dim strWhiteList As String
 
-            strWhiteList = getRegSetting("Whitelist")
+            strWhiteList = getRegSetting("WhiteList")
 
             ' An empty address or an empty list always gives False.
             If strEmailAddress = "" Then

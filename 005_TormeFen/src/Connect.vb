@@ -58,7 +58,7 @@ Public Class Connect
             t = addInInst.GetType
             ' The ProgID is read from the add-in instance by reflection rather than taken as a
             ' constant.
-            oProgID = t.InvokeMember("ProgID", System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.GetField Or System.Reflection.BindingFlags.GetProperty, Nothing, addInInst, s)
+            oProgID = t.InvokeMember("ProgID", System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.GetField Or System.Reflection.BindingFlags.GetProperty, Nothing, addInInst, s)
             sProgID = CStr(oProgID)
             ' Publishes this object through the host's COMAddIns entry, so outside code can reach
             ' GetAddin.
