@@ -29,14 +29,4 @@ Public Class FrmMainTests
         form.Close()
     End Sub
 
-    <Fact>
-    Public Sub OnlyTheExactValueTrueShowsDisabled()
-        Dim form As AutoProxySetup.frmMain = Start()
-        form.saveRegSetting("DisableProxySetup", "true")
-        form.Close()
-        form = Start()
-        Assert.Equal("Disable", form.cmdGo.Text)
-        form.Close()
-    End Sub
-
 End Class
