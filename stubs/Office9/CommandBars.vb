@@ -36,20 +36,71 @@ Public Enum MsoBarPosition
     msoBarPopup = 5
 End Enum
 
-''' <summary>The command bars of one window (an explorer).</summary>
-Public Class CommandBars
+''' <summary>What the collections here share: an item by name (any case) or by position from 1
+''' (an unknown name throws, as Office does), Count, and For Each over a copy.</summary>
+Public MustInherit Class NamedList(Of T)
     Implements IEnumerable
+
+    Friend ReadOnly m_items As New List(Of T)
+    Private ReadOnly m_what As String
+    Private ReadOnly m_name As Func(Of T, String)
+
+    ''' <summary>what: the kind of item, for the error; name: the name an item is found by.</summary>
+    Friend Sub New(ByVal what As String, ByVal name As Func(Of T, String))
+        m_what = what
+        m_name = name
+    End Sub
+
+    Default Public ReadOnly Property Item(ByVal Index As Object) As T
+        Get
+            SyncLock m_items
+                If TypeOf Index Is String Then
+                    For Each x As T In m_items
+                        If String.Equals(m_name(x), CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return x
+                    Next
+                    Throw New ArgumentException("Invalid procedure call or argument: no " & m_what & " '" & CStr(Index) & "'")
+                End If
+                Return m_items(CInt(Index) - 1)
+            End SyncLock
+        End Get
+    End Property
+
+    Public ReadOnly Property Count() As Integer
+        Get
+            SyncLock m_items
+                Return m_items.Count
+            End SyncLock
+        End Get
+    End Property
+
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        SyncLock m_items
+            Return New List(Of T)(m_items).GetEnumerator()
+        End SyncLock
+    End Function
+
+    Friend Sub RemoveItem(ByVal x As T)
+        SyncLock m_items
+            m_items.Remove(x)
+        End SyncLock
+    End Sub
+End Class
+
+''' <summary>The command bars of one window (an explorer), by name or by position.</summary>
+Public Class CommandBars
+    Inherits NamedList(Of CommandBar)
 
     ''' <summary>Host side: goes up on every change of any bar or control, so the host redraws.</summary>
     Public Shared Changes As Integer
-    Private ReadOnly m_bars As New List(Of CommandBar)
     Private ReadOnly m_file As String
 
     Public Sub New()
+        MyBase.New("command bar", Function(bar As CommandBar) bar.Name)
     End Sub
 
     ''' <summary>Host side: the bars kept in this file come back; later changes are saved to it.</summary>
     Public Sub New(ByVal keepFile As String)
+        Me.New()
         m_file = keepFile
         If Not File.Exists(m_file) Then Return
         For Each line As String In File.ReadAllLines(m_file)
@@ -57,7 +108,7 @@ Public Class CommandBars
             If parts.Length < 3 Then Continue For
             Dim bar As New CommandBar(Me)
             bar.Load(parts(0), parts(1) = "True", CType(CInt(parts(2)), MsoBarPosition))
-            m_bars.Add(bar)
+            m_items.Add(bar)
         Next
     End Sub
 
@@ -65,8 +116,8 @@ Public Class CommandBars
     Friend Sub Save()
         If m_file Is Nothing Then Return
         Dim lines As New List(Of String)
-        SyncLock m_bars
-            For Each bar As CommandBar In m_bars
+        SyncLock m_items
+            For Each bar As CommandBar In m_items
                 If bar.Kept Then lines.Add(bar.Name & ControlChars.Tab & bar.Visible.ToString() & ControlChars.Tab & CInt(bar.Position).ToString())
             Next
         End SyncLock
@@ -82,47 +133,16 @@ Public Class CommandBars
         If Name IsNot Nothing AndAlso Not TypeOf Name Is Reflection.Missing Then bar.Name = CStr(Name)
         If Position IsNot Nothing AndAlso Not TypeOf Position Is Reflection.Missing Then bar.Position = CType(CInt(Position), MsoBarPosition)
         bar.Kept = Temporary Is Nothing OrElse TypeOf Temporary Is Reflection.Missing OrElse Not CBool(Temporary)
-        SyncLock m_bars
-            m_bars.Add(bar)
+        SyncLock m_items
+            m_items.Add(bar)
         End SyncLock
         Save()
         Changed()
         Return bar
     End Function
 
-    ''' <summary>By name (any case) or by position from 1; an unknown bar throws, as Office does.</summary>
-    Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBar
-        Get
-            SyncLock m_bars
-                If TypeOf Index Is String Then
-                    For Each bar As CommandBar In m_bars
-                        If String.Equals(bar.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return bar
-                    Next
-                    Throw New ArgumentException("Invalid procedure call or argument: no command bar '" & CStr(Index) & "'")
-                End If
-                Return m_bars(CInt(Index) - 1)
-            End SyncLock
-        End Get
-    End Property
-
-    Public ReadOnly Property Count() As Integer
-        Get
-            SyncLock m_bars
-                Return m_bars.Count
-            End SyncLock
-        End Get
-    End Property
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        SyncLock m_bars
-            Return New List(Of CommandBar)(m_bars).GetEnumerator()
-        End SyncLock
-    End Function
-
     Friend Sub Remove(ByVal bar As CommandBar)
-        SyncLock m_bars
-            m_bars.Remove(bar)
-        End SyncLock
+        RemoveItem(bar)
         Save()
         Changed()
     End Sub
@@ -203,14 +223,14 @@ Public Class CommandBar
     End Sub
 End Class
 
-''' <summary>The controls of a bar or of a popup.</summary>
+''' <summary>The controls of a bar or of a popup, by caption or by position.</summary>
 Public Class CommandBarControls
-    Implements IEnumerable
+    Inherits NamedList(Of CommandBarControl)
 
     Private ReadOnly m_owner As Object
-    Private ReadOnly m_items As New List(Of CommandBarControl)
 
     Friend Sub New(ByVal owner As Object)
+        MyBase.New("control", Function(ctl As CommandBarControl) ctl.Caption)
         m_owner = owner
     End Sub
 
@@ -234,38 +254,8 @@ Public Class CommandBarControls
         Return ctl
     End Function
 
-    Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBarControl
-        Get
-            SyncLock m_items
-                If TypeOf Index Is String Then
-                    For Each ctl As CommandBarControl In m_items
-                        If String.Equals(ctl.Caption, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return ctl
-                    Next
-                    Throw New ArgumentException("Invalid procedure call or argument: no control '" & CStr(Index) & "'")
-                End If
-                Return m_items(CInt(Index) - 1)
-            End SyncLock
-        End Get
-    End Property
-
-    Public ReadOnly Property Count() As Integer
-        Get
-            SyncLock m_items
-                Return m_items.Count
-            End SyncLock
-        End Get
-    End Property
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        SyncLock m_items
-            Return New List(Of CommandBarControl)(m_items).GetEnumerator()
-        End SyncLock
-    End Function
-
     Friend Sub Remove(ByVal ctl As CommandBarControl)
-        SyncLock m_items
-            m_items.Remove(ctl)
-        End SyncLock
+        RemoveItem(ctl)
         CommandBars.Changed()
     End Sub
 End Class
@@ -397,40 +387,13 @@ Public Class CommandBarPopup
     End Sub
 End Class
 
-''' <summary>The COM add-ins the host has loaded.</summary>
+''' <summary>The COM add-ins the host has loaded, by ProgID or by position.</summary>
 Public Class COMAddIns
-    Implements IEnumerable
+    Inherits NamedList(Of COMAddIn)
 
-    Private ReadOnly m_items As New List(Of COMAddIn)
-
-    ''' <summary>By ProgID (any case) or by position from 1.</summary>
-    Default Public ReadOnly Property Item(ByVal Index As Object) As COMAddIn
-        Get
-            SyncLock m_items
-                If TypeOf Index Is String Then
-                    For Each a As COMAddIn In m_items
-                        If String.Equals(a.ProgID, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return a
-                    Next
-                    Throw New ArgumentException("Invalid procedure call or argument: no add-in '" & CStr(Index) & "'")
-                End If
-                Return m_items(CInt(Index) - 1)
-            End SyncLock
-        End Get
-    End Property
-
-    Public ReadOnly Property Count() As Integer
-        Get
-            SyncLock m_items
-                Return m_items.Count
-            End SyncLock
-        End Get
-    End Property
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        SyncLock m_items
-            Return New List(Of COMAddIn)(m_items).GetEnumerator()
-        End SyncLock
-    End Function
+    Public Sub New()
+        MyBase.New("add-in", Function(a As COMAddIn) a.ProgID)
+    End Sub
 
     ''' <summary>Host side: lists an add-in the host is loading, and returns its entry.</summary>
     Public Function Register(ByVal ProgID As String, ByVal Guid As String, ByVal Description As String) As COMAddIn

@@ -253,17 +253,18 @@ End Class
 
 ''' <summary>The sub-folders of a folder (or of the store).</summary>
 Public Class Folders
-    Implements IEnumerable
+    Inherits ItemList(Of MAPIFolder)
 
     Private ReadOnly m_app As Application
     Private ReadOnly m_path As String
 
     Friend Sub New(ByVal app As Application, ByVal path As String)
+        MyBase.New(Nothing)
         m_app = app
         m_path = path
     End Sub
 
-    Private Function List() As List(Of MAPIFolder)
+    Friend Overrides Function List() As List(Of MAPIFolder)
         Dim result As New List(Of MAPIFolder)()
         Dim dirs As String() = Directory.GetDirectories(System.IO.Path.Combine(m_app.StorePath, m_path))
         Array.Sort(dirs, StringComparer.Ordinal)
@@ -275,14 +276,8 @@ Public Class Folders
         Return result
     End Function
 
-    Public ReadOnly Property Count() As Integer
-        Get
-            Return List().Count
-        End Get
-    End Property
-
     ''' <summary>By name (any case) or by position from 1.</summary>
-    Default Public ReadOnly Property Item(ByVal Index As Object) As MAPIFolder
+    Default Public Overrides ReadOnly Property Item(ByVal Index As Object) As MAPIFolder
         Get
             If TypeOf Index Is String Then
                 For Each f As MAPIFolder In List()
@@ -296,10 +291,6 @@ Public Class Folders
 
     Public Function Add(ByVal Name As String, Optional ByVal Type As Object = Nothing) As MAPIFolder
         Return m_app.Session.FolderByPath(If(m_path = "", Name, m_path & "/" & Name), True)
-    End Function
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return List().GetEnumerator()
     End Function
 End Class
 
@@ -409,7 +400,7 @@ Public Delegate Sub ItemsEvents_ItemAddEventHandler(ByVal Item As Object)
 
 ''' <summary>The items of a folder, live (each call reads the folder), optionally restricted.</summary>
 Public Class Items
-    Implements IEnumerable
+    Inherits ItemList(Of Object)
 
     Private ReadOnly m_folder As MAPIFolder
     Private ReadOnly m_filter As String
@@ -417,6 +408,7 @@ Public Class Items
     Public Event ItemAdd As ItemsEvents_ItemAddEventHandler
 
     Friend Sub New(ByVal folder As MAPIFolder, ByVal filter As String)
+        MyBase.New(Nothing)
         m_folder = folder
         m_filter = filter
         folder.Watch(Me)
@@ -426,7 +418,7 @@ Public Class Items
         If m_filter Is Nothing OrElse Restriction.Matches(item, m_filter) Then RaiseEvent ItemAdd(item)
     End Sub
 
-    Private Function List() As List(Of Object)
+    Friend Overrides Function List() As List(Of Object)
         Dim result As New List(Of Object)()
         SyncLock m_folder.Application.StoreLock
             For Each f As String In m_folder.Files()
@@ -437,14 +429,8 @@ Public Class Items
         Return result
     End Function
 
-    Public ReadOnly Property Count() As Integer
-        Get
-            Return List().Count
-        End Get
-    End Property
-
     ''' <summary>By position from 1.</summary>
-    Default Public ReadOnly Property Item(ByVal Index As Object) As Object
+    Default Public Overrides ReadOnly Property Item(ByVal Index As Object) As Object
         Get
             Dim l As List(Of Object) = List()
             Dim i As Integer = CInt(Index)
@@ -465,10 +451,6 @@ Public Class Items
             Return m_folder
         End Get
     End Property
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return List().GetEnumerator()
-    End Function
 End Class
 
 ''' <summary>Outlook's Restrict filter: "[Property] = value" conditions joined by AND; a value is

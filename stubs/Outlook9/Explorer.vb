@@ -69,36 +69,52 @@ Public Class ExplorerClass
     End Sub
 End Class
 
-Public Class Selection
+''' <summary>What the collections here share: Count, the item by position from 1, and For Each,
+''' over the items List answers (the kept list, or, in a live collection, read afresh).</summary>
+Public MustInherit Class ItemList(Of T)
     Implements IEnumerable
 
-    Private ReadOnly m_items As List(Of Object)
+    Friend ReadOnly m_items As List(Of T)
 
-    Friend Sub New(ByVal items As List(Of Object))
+    Friend Sub New(ByVal items As List(Of T))
         m_items = items
     End Sub
 
+    Friend Overridable Function List() As List(Of T)
+        Return m_items
+    End Function
+
     Public ReadOnly Property Count() As Integer
         Get
-            Return m_items.Count
+            Return List().Count
         End Get
     End Property
 
-    Default Public ReadOnly Property Item(ByVal Index As Object) As Object
+    Default Public Overridable ReadOnly Property Item(ByVal Index As Object) As T
         Get
-            Return m_items(CInt(Index) - 1)
+            Return List()(CInt(Index) - 1)
         End Get
     End Property
 
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return m_items.GetEnumerator()
+    Public Overridable Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        Return List().GetEnumerator()
     End Function
 End Class
 
-Public Class Explorers
-    Implements IEnumerable
+Public Class Selection
+    Inherits ItemList(Of Object)
 
-    Private ReadOnly m_items As New List(Of ExplorerClass)
+    Friend Sub New(ByVal items As List(Of Object))
+        MyBase.New(items)
+    End Sub
+End Class
+
+Public Class Explorers
+    Inherits ItemList(Of ExplorerClass)
+
+    Public Sub New()
+        MyBase.New(New List(Of ExplorerClass))
+    End Sub
 
     Friend Sub Add(ByVal e As ExplorerClass)
         m_items.Add(e)
@@ -108,44 +124,19 @@ Public Class Explorers
         m_items.Remove(e)
     End Sub
 
-    Public ReadOnly Property Count() As Integer
-        Get
-            Return m_items.Count
-        End Get
-    End Property
-
-    Default Public ReadOnly Property Item(ByVal Index As Object) As ExplorerClass
-        Get
-            Return m_items(CInt(Index) - 1)
-        End Get
-    End Property
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+    ''' <summary>Walks a copy: an explorer may close on the way.</summary>
+    Public Overrides Function GetEnumerator() As IEnumerator
         Return New List(Of ExplorerClass)(m_items).GetEnumerator()
     End Function
 End Class
 
 ''' <summary>The open item windows: none, this host opens no item windows.</summary>
 Public Class Inspectors
-    Implements IEnumerable
+    Inherits ItemList(Of Object)
 
-    Private ReadOnly m_items As New List(Of Object)
-
-    Public ReadOnly Property Count() As Integer
-        Get
-            Return m_items.Count
-        End Get
-    End Property
-
-    Default Public ReadOnly Property Item(ByVal Index As Object) As Object
-        Get
-            Return m_items(CInt(Index) - 1)
-        End Get
-    End Property
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return m_items.GetEnumerator()
-    End Function
+    Public Sub New()
+        MyBase.New(New List(Of Object))
+    End Sub
 End Class
 
 ' The Outlook Bar types the add-in declares fields of; it calls no member of them.

@@ -158,10 +158,45 @@ Public Class MimeMessage
     End Function
 End Class
 
+''' <summary>What mail and contact items share: the store file they are, in its folder.</summary>
+Public MustInherit Class StoreItem
+    Friend ReadOnly m_app As Application
+    Friend m_folder As MAPIFolder
+    Friend m_file As String
+
+    Friend Sub New(ByVal app As Application, ByVal folder As MAPIFolder, ByVal file As String)
+        m_app = app
+        m_folder = folder
+        m_file = file
+    End Sub
+
+    Public ReadOnly Property EntryID() As String
+        Get
+            If m_file Is Nothing Then Return ""
+            Return Outlook9.Application.ToID(m_folder.FolderPath & "/" & System.IO.Path.GetFileName(m_file))
+        End Get
+    End Property
+
+    Public ReadOnly Property Parent() As MAPIFolder
+        Get
+            Return m_folder
+        End Get
+    End Property
+
+    ''' <summary>Moves the item and its file into the folder (ItemAdd fires there).</summary>
+    Public Function Move(ByVal DestFldr As MAPIFolder) As Object
+        If m_file Is Nothing Then Throw New InvalidOperationException("The item has not been saved.")
+        If DestFldr.FullPath = m_folder.FullPath Then Return Me
+        m_file = m_app.MoveFile(m_file, DestFldr)
+        m_folder = DestFldr
+        DestFldr.ItemArrived(m_file)
+        Return Me
+    End Function
+End Class
+
 Public Class MailItem
-    Private ReadOnly m_app As Application
-    Private m_folder As MAPIFolder
-    Private m_file As String
+    Inherits StoreItem
+
     Private m_message As MimeMessage
     Private m_subject As String
     Private m_body As String
@@ -169,9 +204,7 @@ Public Class MailItem
     Private ReadOnly m_recipients As Recipients
 
     Friend Sub New(ByVal app As Application, ByVal folder As MAPIFolder, ByVal file As String)
-        m_app = app
-        m_folder = folder
-        m_file = file
+        MyBase.New(app, folder, file)
         m_recipients = New Recipients(app)
         If file Is Nothing Then
             m_message = New MimeMessage()
@@ -305,29 +338,6 @@ Public Class MailItem
         End Get
     End Property
 
-    Public ReadOnly Property EntryID() As String
-        Get
-            If m_file Is Nothing Then Return ""
-            Return Outlook9.Application.ToID(m_folder.FolderPath & "/" & System.IO.Path.GetFileName(m_file))
-        End Get
-    End Property
-
-    Public ReadOnly Property Parent() As MAPIFolder
-        Get
-            Return m_folder
-        End Get
-    End Property
-
-    ''' <summary>Moves the item and its file into the folder (ItemAdd fires there).</summary>
-    Public Function Move(ByVal DestFldr As MAPIFolder) As Object
-        If m_file Is Nothing Then Throw New InvalidOperationException("The item has not been saved.")
-        If DestFldr.FullPath = m_folder.FullPath Then Return Me
-        m_file = m_app.MoveFile(m_file, DestFldr)
-        m_folder = DestFldr
-        DestFldr.ItemArrived(m_file)
-        Return Me
-    End Function
-
     ''' <summary>Sends the item: it is written as an .eml into Sent Items, From the store's user.</summary>
     Public Sub Send()
         If m_recipients.Count = 0 Then Throw New InvalidOperationException("There must be at least one name or distribution list in the To, Cc, or Bcc box.")
@@ -372,16 +382,13 @@ Public Class MailItem
 End Class
 
 Public Class ContactItem
-    Private ReadOnly m_app As Application
-    Private m_folder As MAPIFolder
-    Private m_file As String
+    Inherits StoreItem
+
     Private m_fullName As String = ""
     Private m_email As String = ""
 
     Friend Sub New(ByVal app As Application, ByVal folder As MAPIFolder, ByVal file As String)
-        m_app = app
-        m_folder = folder
-        m_file = file
+        MyBase.New(app, folder, file)
         If file Is Nothing Then Return
         For Each line As String In System.IO.File.ReadAllLines(file)
             Dim colon As Integer = line.IndexOf(":"c)
@@ -434,52 +441,18 @@ Public Class ContactItem
             Return False
         End Get
     End Property
-
-    Public ReadOnly Property EntryID() As String
-        Get
-            If m_file Is Nothing Then Return ""
-            Return Outlook9.Application.ToID(m_folder.FolderPath & "/" & System.IO.Path.GetFileName(m_file))
-        End Get
-    End Property
-
-    Public ReadOnly Property Parent() As MAPIFolder
-        Get
-            Return m_folder
-        End Get
-    End Property
-
-    Public Function Move(ByVal DestFldr As MAPIFolder) As Object
-        If m_file Is Nothing Then Throw New InvalidOperationException("The item has not been saved.")
-        If DestFldr.FullPath = m_folder.FullPath Then Return Me
-        m_file = m_app.MoveFile(m_file, DestFldr)
-        m_folder = DestFldr
-        DestFldr.ItemArrived(m_file)
-        Return Me
-    End Function
 End Class
 
+''' <summary>The recipients of a mail item, by position from 1.</summary>
 Public Class Recipients
-    Implements IEnumerable
+    Inherits ItemList(Of Recipient)
 
     Private ReadOnly m_app As Application
-    Private ReadOnly m_items As New List(Of Recipient)
 
     Friend Sub New(ByVal app As Application)
+        MyBase.New(New List(Of Recipient))
         m_app = app
     End Sub
-
-    Public ReadOnly Property Count() As Integer
-        Get
-            Return m_items.Count
-        End Get
-    End Property
-
-    ''' <summary>By position from 1.</summary>
-    Default Public ReadOnly Property Item(ByVal Index As Object) As Recipient
-        Get
-            Return m_items(CInt(Index) - 1)
-        End Get
-    End Property
 
     ''' <summary>Adds a recipient: an address, or "Name &lt;address&gt;".</summary>
     Public Function Add(ByVal Name As String) As Recipient
@@ -500,10 +473,6 @@ Public Class Recipients
     Public Sub Remove(ByVal Index As Integer)
         m_items.RemoveAt(Index - 1)
     End Sub
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return m_items.GetEnumerator()
-    End Function
 End Class
 
 Public Class Recipient
