@@ -185,19 +185,11 @@ Module OptOutService
 
     ' ---- the operations ----
 
-    ' Rows of the URI list changed since the date, in the shape of the client's dstURI
-    ' (data set dstURI, its namespace, table UR with ID, URI, D), so the cache reads back.
+    ' Rows of the URI list changed since the date, in the client's own typed DataSet dstURI
+    ' (005's file, linked), so the cache reads back.
     Private Function GetURIListByDate(ByVal since As DateTime) As DataSet
-        Dim ds As New DataSet("dstURI")
-        ds.Namespace = "http://www.tempuri.org/DataSet1.xsd"
-        ds.Prefix = ""
-        ds.Locale = New System.Globalization.CultureInfo("en-US")
-        ds.CaseSensitive = False
-        Dim t As DataTable = ds.Tables.Add("UR")
-        Dim id As DataColumn = t.Columns.Add("ID", GetType(Integer))
-        t.Columns.Add("URI", GetType(String))
-        t.Columns.Add("D", GetType(Integer))
-        t.Constraints.Add(New UniqueConstraint("Constraint1", New DataColumn() {id}, True))
+        Dim ds As New dstURI
+        Dim t As DataTable = ds.UR
         For Each row As DataRow In uris.Rows
             If CDate(row("Changed")) >= since Then t.Rows.Add(New Object() {row("ID"), row("URI"), row("D")})
         Next
