@@ -1,8 +1,6 @@
 ' Helpers for the AltaVel tests: the settings, the dialogs the forms open, the service stand-in.
-Imports System.Configuration
 Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports Microsoft.Win32
 
@@ -46,38 +44,19 @@ Public Module Support
         End Get
     End Property
 
-    ' ---- the opt-out service stand-in, started once from dist/ on a free loopback port ----
+    ' ---- the opt-out service stand-in, started once on a free loopback port ----
 
     Private mstrServiceUrl As String
 
     Public Function ServiceUrl() As String
-        If mstrServiceUrl Is Nothing Then
-            Dim l As New TcpListener(IPAddress.Loopback, 0)
-            l.Start()
-            Dim intPort As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
-            l.Stop()
-            Dim strExe As String = Path.GetFullPath(Path.Combine(ExeFolder, "..", "..", "..", "dist", "OptOutService.exe"))
-            Dim objProcess As Process = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ " & intPort) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() objProcess.Kill()
-            objProcess.StandardOutput.ReadLine()
-            mstrServiceUrl = "http://127.0.0.1:" & intPort & "/gateway/optoutnotifier.asmx"
-        End If
+        If mstrServiceUrl Is Nothing Then mstrServiceUrl = StartOptOutService()
         Return mstrServiceUrl
     End Function
 
-    ''' <summary>
-    ''' Points the proxy (which reads the appSettings key when it is made) at strUrl, as AltaVel's
-    ''' App.config does; the test process has no such file of its own. Under Mono the first proxy
-    ''' hands configuration to System.Web, which keeps one appSettings collection from then on.
-    ''' </summary>
+    ''' <summary>Points the proxy at strUrl, as AltaVel's App.config does.</summary>
     Public Sub UseService(ByVal strUrl As String)
         mbolServiceSet = True
-        Dim objProxy As New AltaVel.OptOutServices.OptOutNotifier
-#Disable Warning BC40000
-        Dim colSettings As Specialized.NameValueCollection = ConfigurationSettings.AppSettings
-#Enable Warning BC40000
-        GetType(Specialized.NameObjectCollectionBase).GetProperty("IsReadOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(colSettings, False)
-        colSettings.Set("TormeFen.OptOutServices.OptOutNotifier", strUrl)
+        PointProxyAt(Of AltaVel.OptOutServices.OptOutNotifier)(strUrl)
     End Sub
 
     Private mbolServiceSet As Boolean

@@ -1,46 +1,13 @@
-Imports System.Configuration
 Imports System.Diagnostics
-Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Microsoft.Win32
 
 ' The opt-out service stand-in, running for all tests, and the add-in's proxy pointed at it.
 Public Class ServiceFixture
-    Implements IDisposable
-    Public Const Url As String = "http://127.0.0.1:18731/optoutnotifier.asmx"
-    ReadOnly service As Process
-
     Public Sub New()
-        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Store.Dir, "OptOutService.exe") & """ 18731")
-        info.UseShellExecute = False
-        info.RedirectStandardOutput = True
-        service = Process.Start(info)
-        service.BeginOutputReadLine()
-        Store.WaitFor(Function()
-                          Try
-                              Using c As New Net.Sockets.TcpClient("127.0.0.1", 18731)
-                              End Using
-                              Return True
-                          Catch
-                              Return False
-                          End Try
-                      End Function)
-        ' The proxy reads its address from the program's appSettings, here the test runner's:
-        ' the key is added to the configuration Mono loaded, which is put back once the proxy's
-        ' System.Web.Services has put its own in place.
-        Dim field As FieldInfo = GetType(ConfigurationManager).GetField("configSystem", BindingFlags.NonPublic Or BindingFlags.Static)
-        Dim s As Object = ConfigurationManager.AppSettings
-        Dim cs As Object = field.GetValue(Nothing)
-        Dim cfg As Configuration = cs.GetType().GetProperty("Configuration", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(cs, Nothing)
-        cfg.AppSettings.Settings.Remove("TormeFen.OptOutServices.OptOutNotifier")
-        cfg.AppSettings.Settings.Add("TormeFen.OptOutServices.OptOutNotifier", Url)
-        s = New TormeFen.OptOutServices.OptOutNotifier()
-        field.SetValue(Nothing, cs)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        service.Kill()
+        ' The proxy reads its address from the program's appSettings, here the test runner's.
+        PointProxyAt(Of TormeFen.OptOutServices.OptOutNotifier)(StartOptOutService())
     End Sub
 End Class
 
