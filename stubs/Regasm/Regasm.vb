@@ -32,20 +32,37 @@ Module Regasm
             Return 100
         End Try
         Dim count As Integer = 0
+        ' RegisterComponents starts its two runs without waiting: each Mono process saves its own
+        ' copy of a key's values, so two at once would drop each other's. One run at a time, each
+        ' reading the keys after the other has saved them.
+        Dim lockFile As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "Regasm.lock")
+        Dim lockUntil As Date = Now.AddSeconds(30)
+        Dim held As FileStream = Nothing
+        Do Until held IsNot Nothing OrElse Now > lockUntil
+            Try
+                held = New FileStream(lockFile, FileMode.CreateNew, FileAccess.Write, FileShare.None, 1, FileOptions.DeleteOnClose)
+            Catch ex As IOException
+                Threading.Thread.Sleep(50)
+            End Try
+        Loop
         For Each t As Type In types
             Dim progId As ProgIdAttribute = Attribute.GetCustomAttribute(t, GetType(ProgIdAttribute))
             Dim guid As GuidAttribute = Attribute.GetCustomAttribute(t, GetType(GuidAttribute))
             If Not t.IsClass OrElse progId Is Nothing OrElse guid Is Nothing Then Continue For
             Dim clsid As String = "{" & New Guid(guid.Value).ToString().ToUpper() & "}"
             Dim classes As RegistryKey = Registry.CurrentUser.CreateSubKey("Software").CreateSubKey("Classes")
-            classes.CreateSubKey(progId.Value).CreateSubKey("CLSID").SetValue("", clsid)
+            Dim progKey As RegistryKey = classes.CreateSubKey(progId.Value).CreateSubKey("CLSID")
+            progKey.SetValue("", clsid)
             Dim server As RegistryKey = classes.CreateSubKey("CLSID").CreateSubKey(clsid).CreateSubKey("InprocServer32")
             server.SetValue("", "mscoree.dll")
             server.SetValue("Class", t.FullName)
             server.SetValue("Assembly", asm.FullName)
             If codeBase Then server.SetValue("CodeBase", New Uri(path).AbsoluteUri)
+            progKey.Flush()
+            server.Flush()
             count += 1
         Next
+        If held IsNot Nothing Then held.Dispose()
         Console.WriteLine("Types registered successfully: " & count)
         Return 0
     End Function

@@ -40,6 +40,17 @@ Public Class RegisterTests
         Return messages
     End Function
 
+    Shared Function RegasmRunning() As Boolean
+        For Each strProcess As String In Directory.GetDirectories("/proc")
+            Try
+                If File.ReadAllText(Path.Combine(strProcess, "cmdline")).Contains("Regasm.exe") Then Return True
+            Catch ex As Exception
+                ' The process ended while it was looked at.
+            End Try
+        Next
+        Return False
+    End Function
+
     <Fact>
     Public Sub LoadRunsRegasmTwiceBesideTheProgramAndEnds()
         Assert.Equal(dir & Path.DirectorySeparatorChar, getExePath())
@@ -48,7 +59,12 @@ Public Class RegisterTests
 
         Assert.Equal("", ShowForm1(work))
 
-        ' The form ends once the /codebase run has exited: both runs registered the class there.
+        ' The form ends once the /codebase run has exited; the first run, which nothing waits for,
+        ' may still be saving: both have ended before what they registered is read.
+        Dim deadline As Date = Now.AddSeconds(30)
+        Do While RegasmRunning() AndAlso Now < deadline
+            Threading.Thread.Sleep(100)
+        Loop
         Dim server As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Classes\CLSID\{5B1D6A2E-4C3F-4F7A-9D2B-0A1B2C3D4E5F}\InprocServer32")
         Assert.Equal("RegisterComponents.Tests.Probe", server.GetValue("Class"))
         Assert.EndsWith("/TormeFen.dll", server.GetValue("CodeBase").ToString())
