@@ -36,7 +36,6 @@ gcc -shared -fPIC -O2 -pthread -o "$dist/libExpressHook.so" stubs/ExpressHook/Ex
 
 [ "${1:-}" = test ] || exit 0
 
-xunit=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 tests=(
   tests/RegisterComponents.Tests/RegisterComponents.Tests.vbproj
   tests/AutoProxySetup.Tests/AutoProxySetup.Tests.vbproj
@@ -49,6 +48,7 @@ export HOME=$(mktemp -d)   # a throwaway registry under $HOME/.mono
 for t in "${tests[@]}"; do
   out=$(dirname "$t")/bin
   dotnet build "$t" -nologo -v q -clp:ErrorsOnly\;NoSummary -o "$out"
+  xunit=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
   dll=$out/$(basename "$t" | sed 's/\.[a-z]*proj$//').dll
   xvfb-run -a mono "$xunit" "$dll" -noappdomain -parallel none | tee /tmp/xunit.$$.log || true
   sum=$(grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' /tmp/xunit.$$.log | tail -1)
