@@ -1,8 +1,10 @@
 ' Stand-in for Outlook itself (the host program of COM add-ins). Usage:
 '   mono OutlookHost.exe <store folder> [<ProgId> ...]
-' Opens the mail store folder through the Outlook9 stand-in, loads each ProgId as Outlook loads
-' an add-in (HKCU\Software\Classes\<ProgId>\CLSID, then CLSID\{guid}\InprocServer32: Class,
-' Assembly, CodeBase as Regasm wrote them), calls OnConnection and OnStartupComplete, shows the
+' Opens the mail store folder through the Outlook9 stand-in, adds each ProgId given to Outlook's
+' add-in list (HKCU\Software\Microsoft\Office\Outlook\Addins\<ProgId>, LoadBehavior 3), loads
+' each add-in listed there with LoadBehavior 3 as Outlook loads an add-in
+' (HKCU\Software\Classes\<ProgId>\CLSID, then CLSID\{guid}\InprocServer32: Class, Assembly,
+' CodeBase as Regasm wrote them), calls OnConnection and OnStartupComplete, shows the
 ' explorer with the add-ins' command bars and runs a WinForms message loop. It reads commands on
 ' standard input, one a line; every answer ends with a line starting "ok" or "error" (rows before
 ' it are tab-separated). Startup answers one line per add-in, then "ready".
@@ -53,8 +55,21 @@ Module OutlookHost
             Return 1
         End If
         m_storePath = args(0)
-        m_progIds = New String(args.Length - 2) {}
-        Array.Copy(args, 1, m_progIds, 0, args.Length - 1)
+        ' Outlook's add-in list: a ProgId given here is added as the COM Add-Ins dialog adds one,
+        ' and each add-in listed there to load at start (LoadBehavior 3) is loaded.
+        Dim addIns As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Office\Outlook\Addins")
+        For i As Integer = 1 To args.Length - 1
+            Dim entry As RegistryKey = addIns.CreateSubKey(args(i))
+            entry.SetValue("LoadBehavior", 3)
+            ' Saved at once: Mono's registry shows a key to a later read through another path
+            ' (the add-in's "Software\\...") only once it is on disk.
+            entry.Flush()
+        Next
+        Dim listed As New List(Of String)
+        For Each progId As String In addIns.GetSubKeyNames()
+            If CInt(addIns.OpenSubKey(progId).GetValue("LoadBehavior", 0)) = 3 Then listed.Add(progId)
+        Next
+        m_progIds = listed.ToArray()
         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.CatchException)
         AddHandler Application.ThreadException, Sub(s As Object, e As ThreadExceptionEventArgs) Console.Error.WriteLine("Unhandled: " & e.Exception.ToString())
         AddHandler Application.Idle, AddressOf OnIdle
