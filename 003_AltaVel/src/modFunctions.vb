@@ -46,10 +46,10 @@ Partial Module modFunctions
             bolSpam = False
             iRuleCount = mobjdstViolators.Tables(0).Rows.Count - 1
 
-            Dim mBreak As Match = Regex.Match(strData, "\r?\n\r?\n")
-            If mBreak.Success Then
-                strHeaders = strData.Substring(0, mBreak.Index)
-                strBody = strData.Substring(mBreak.Index + mBreak.Length)
+            Dim objBreak As Match = Regex.Match(strData, "\r?\n\r?\n")
+            If objBreak.Success Then
+                strHeaders = strData.Substring(0, objBreak.Index)
+                strBody = strData.Substring(objBreak.Index + objBreak.Length)
             End If
             ' Lowercased because it is compared with lowercased rule URIs, as in cleanseData.
             strBody = LCase(strBody)
@@ -108,9 +108,9 @@ Partial Module modFunctions
                     lngSpamCount = lngSpamCount + 1
                     saveRegSetting("SpamFound", lngSpamCount)
 
-                    Dim mSubject As Match = Regex.Match(strHeaders, "^Subject:[ \t]*", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
-                    If mSubject.Success Then
-                        strData = strData.Insert(mSubject.Index + mSubject.Length, "[SPAM] ")
+                    Dim objSubject As Match = Regex.Match(strHeaders, "^Subject:[ \t]*", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+                    If objSubject.Success Then
+                        strData = strData.Insert(objSubject.Index + objSubject.Length, "[SPAM] ")
                     Else
                         strData = "Subject: [SPAM] " & vbCrLf & strData
                     End If
