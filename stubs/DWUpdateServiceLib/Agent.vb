@@ -5,7 +5,6 @@ Imports System
 
 Public Enum RunType
     RunOnline = 0
-    RunSilent = 1
 End Enum
 
 Public Class Agent

@@ -3,15 +3,11 @@
 Imports System
 
 Public Enum ext_ConnectMode
-    ext_cm_AfterStartup = 0
     ext_cm_Startup = 1
-    ext_cm_External = 2
-    ext_cm_CommandLine = 3
 End Enum
 
 Public Enum ext_DisconnectMode
     ext_dm_HostShutdown = 0
-    ext_dm_UserClosed = 1
 End Enum
 
 Public Interface IDTExtensibility2

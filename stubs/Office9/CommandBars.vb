@@ -9,31 +9,14 @@ Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.IO
 Imports System.Threading
-Imports System.Windows.Forms
 
 Public Enum MsoControlType
-    msoControlCustom = 0
     msoControlButton = 1
-    msoControlEdit = 2
-    msoControlDropdown = 3
-    msoControlComboBox = 4
     msoControlPopup = 10
 End Enum
 
-Public Enum MsoButtonStyle
-    msoButtonAutomatic = 0
-    msoButtonIcon = 1
-    msoButtonCaption = 2
-    msoButtonIconAndCaption = 3
-End Enum
-
 Public Enum MsoBarPosition
-    msoBarLeft = 0
     msoBarTop = 1
-    msoBarRight = 2
-    msoBarBottom = 3
-    msoBarFloating = 4
-    msoBarPopup = 5
 End Enum
 
 ''' <summary>What the collections here share: an item by name (any case) or by position from 1
@@ -152,7 +135,6 @@ Public Class CommandBar
     Private ReadOnly m_parent As CommandBars
     Private m_name As String = ""
     Private m_visible As Boolean = True
-    Private m_enabled As Boolean = True
     Private m_position As MsoBarPosition = MsoBarPosition.msoBarTop
     Private ReadOnly m_controls As CommandBarControls
 
@@ -194,16 +176,7 @@ Public Class CommandBar
         End Set
     End Property
 
-    Public Property Enabled() As Boolean
-        Get
-            Return m_enabled
-        End Get
-        Set(ByVal value As Boolean)
-            m_enabled = value : Changed()
-        End Set
-    End Property
-
-    Public Property Position() As MsoBarPosition
+    Friend Property Position() As MsoBarPosition
         Get
             Return m_position
         End Get
@@ -241,32 +214,19 @@ Public Class CommandBarControls
         Else
             ctl = New CommandBarButton()
         End If
-        ctl.m_parent = Me
-        If Parameter IsNot Nothing AndAlso Not TypeOf Parameter Is Reflection.Missing Then ctl.Parameter = CStr(Parameter)
         SyncLock m_items
-            If Before IsNot Nothing AndAlso Not TypeOf Before Is Reflection.Missing Then
-                m_items.Insert(Math.Min(Math.Max(CInt(Before) - 1, 0), m_items.Count), ctl)
-            Else
-                m_items.Add(ctl)
-            End If
+            m_items.Add(ctl)
         End SyncLock
         CommandBars.Changed()
         Return ctl
     End Function
-
-    Friend Sub Remove(ByVal ctl As CommandBarControl)
-        RemoveItem(ctl)
-        CommandBars.Changed()
-    End Sub
 End Class
 
 ''' <summary>What buttons and popups share.</summary>
 Public MustInherit Class CommandBarControl
-    Friend m_parent As CommandBarControls
     Private m_caption As String = ""
     Private m_enabled As Boolean = True
     Private m_visible As Boolean = True
-    Private m_beginGroup As Boolean
     Private m_tooltip As String = ""
 
     Public Property Caption() As String
@@ -296,15 +256,6 @@ Public MustInherit Class CommandBarControl
         End Set
     End Property
 
-    Public Property BeginGroup() As Boolean
-        Get
-            Return m_beginGroup
-        End Get
-        Set(ByVal value As Boolean)
-            m_beginGroup = value : CommandBars.Changed()
-        End Set
-    End Property
-
     Public Property TooltipText() As String
         Get
             Return m_tooltip
@@ -313,14 +264,6 @@ Public MustInherit Class CommandBarControl
             m_tooltip = value : CommandBars.Changed()
         End Set
     End Property
-
-    Public Property Tag As String = ""
-    Public Property Parameter As String = ""
-    Public Property OnAction As String = ""
-
-    Public Sub Delete(Optional ByVal Temporary As Object = Nothing)
-        If m_parent IsNot Nothing Then m_parent.Remove(Me)
-    End Sub
 
     ''' <summary>Runs the control as a click would.</summary>
     Public MustOverride Sub Execute()
@@ -331,21 +274,9 @@ Public Delegate Sub _CommandBarButtonEvents_ClickEventHandler(ByVal Ctrl As Comm
 Public Class CommandBarButton
     Inherits CommandBarControl
 
-    Private m_style As MsoButtonStyle = MsoButtonStyle.msoButtonAutomatic
     Private m_face As Image
 
     Public Event Click As _CommandBarButtonEvents_ClickEventHandler
-
-    Public Property Style() As MsoButtonStyle
-        Get
-            Return m_style
-        End Get
-        Set(ByVal value As MsoButtonStyle)
-            m_style = value : CommandBars.Changed()
-        End Set
-    End Property
-
-    Public Property FaceId As Integer
 
     ''' <summary>Host side: the face pasted from the clipboard, or Nothing.</summary>
     Public ReadOnly Property FaceImage() As Image
@@ -353,18 +284,6 @@ Public Class CommandBarButton
             Return m_face
         End Get
     End Property
-
-    ''' <summary>Takes the button's face from the image on the clipboard.</summary>
-    Public Sub PasteFace()
-        Dim img As Image = Nothing
-        Try
-            img = Clipboard.GetImage()
-        Catch
-        End Try
-        If img Is Nothing Then Throw New InvalidOperationException("PasteFace: no picture on the clipboard")
-        m_face = img
-        CommandBars.Changed()
-    End Sub
 
     Public Overrides Sub Execute()
         Dim cancel As Boolean = False
@@ -397,7 +316,7 @@ Public Class COMAddIns
 
     ''' <summary>Host side: lists an add-in the host is loading, and returns its entry.</summary>
     Public Function Register(ByVal ProgID As String, ByVal Guid As String, ByVal Description As String) As COMAddIn
-        Dim a As New COMAddIn(ProgID, Guid, Description)
+        Dim a As New COMAddIn(ProgID)
         SyncLock m_items
             m_items.Add(a)
         End SyncLock
@@ -408,12 +327,9 @@ End Class
 ''' <summary>One loaded add-in; also what the host passes to OnConnection as AddInInst.</summary>
 Public Class COMAddIn
     Private ReadOnly m_progId As String
-    Private ReadOnly m_guid As String
 
-    Friend Sub New(ByVal progId As String, ByVal guid As String, ByVal description As String)
+    Friend Sub New(ByVal progId As String)
         m_progId = progId
-        m_guid = guid
-        Me.Description = description
     End Sub
 
     Public ReadOnly Property ProgID() As String
@@ -422,13 +338,6 @@ Public Class COMAddIn
         End Get
     End Property
 
-    Public ReadOnly Property Guid() As String
-        Get
-            Return m_guid
-        End Get
-    End Property
-
-    Public Property Description As String
     Public Property Connect As Boolean
     ''' <summary>What the add-in publishes for outside code.</summary>
     Public Property [Object] As Object

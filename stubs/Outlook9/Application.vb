@@ -10,26 +10,13 @@ Imports System.Text
 Imports System.Threading
 
 Public Enum OlDefaultFolders
-    olFolderDeletedItems = 3
-    olFolderOutbox = 4
     olFolderSentMail = 5
     olFolderInbox = 6
-    olFolderCalendar = 9
     olFolderContacts = 10
-    olFolderJournal = 11
-    olFolderNotes = 12
-    olFolderTasks = 13
-    olFolderDrafts = 16
 End Enum
 
 Public Enum OlItemType
     olMailItem = 0
-    olAppointmentItem = 1
-    olContactItem = 2
-    olTaskItem = 3
-    olJournalItem = 4
-    olNoteItem = 5
-    olPostItem = 6
 End Enum
 
 Public Class Application
@@ -67,18 +54,6 @@ Public Class Application
             m_context.Post(Sub(state As Object) action(), Nothing)
         End If
     End Sub
-
-    Public ReadOnly Property Name() As String
-        Get
-            Return "Outlook"
-        End Get
-    End Property
-
-    Public ReadOnly Property Version() As String
-        Get
-            Return "9.0.0.0"
-        End Get
-    End Property
 
     Public ReadOnly Property Session() As [NameSpace]
         Get
@@ -119,8 +94,6 @@ Public Class Application
         Select Case ItemType
             Case OlItemType.olMailItem
                 Return New MailItem(Me, Nothing, Nothing)
-            Case OlItemType.olContactItem
-                Return New ContactItem(Me, Nothing, Nothing)
             Case Else
                 Throw New NotSupportedException("CreateItem: item type " & ItemType.ToString())
         End Select
@@ -160,7 +133,9 @@ Public Class Application
         End SyncLock
     End Function
 
-    Friend Shared Function FreeName(ByVal dir As String, ByVal name As String) As String
+    ''' <summary>Host side: a free file name for name in dir: name itself, else name-2, name-3, ...
+    ''' (before the extension).</summary>
+    Public Shared Function FreeName(ByVal dir As String, ByVal name As String) As String
         Dim target As String = System.IO.Path.Combine(dir, name)
         Dim n As Integer = 2
         While System.IO.File.Exists(target)
@@ -180,18 +155,6 @@ Public Class [NameSpace]
     Friend Sub New(ByVal app As Application)
         m_app = app
     End Sub
-
-    Public ReadOnly Property Application() As Application
-        Get
-            Return m_app
-        End Get
-    End Property
-
-    Public ReadOnly Property Type() As String
-        Get
-            Return "MAPI"
-        End Get
-    End Property
 
     ''' <summary>Host side: the folder at this path in the store ("Inbox", "Spam", ...), made if
     ''' missing when create is set; otherwise Nothing if missing.</summary>
@@ -218,9 +181,6 @@ Public Class [NameSpace]
             Case OlDefaultFolders.olFolderInbox : Return FolderByPath("Inbox", True)
             Case OlDefaultFolders.olFolderSentMail : Return FolderByPath("Sent Items", True)
             Case OlDefaultFolders.olFolderContacts : Return FolderByPath("Contacts", True)
-            Case OlDefaultFolders.olFolderDeletedItems : Return FolderByPath("Deleted Items", True)
-            Case OlDefaultFolders.olFolderOutbox : Return FolderByPath("Outbox", True)
-            Case OlDefaultFolders.olFolderDrafts : Return FolderByPath("Drafts", True)
             Case Else
                 Throw New ArgumentException("GetDefaultFolder: no folder for " & FolderType.ToString())
         End Select
@@ -275,23 +235,6 @@ Public Class Folders
         Next
         Return result
     End Function
-
-    ''' <summary>By name (any case) or by position from 1.</summary>
-    Default Public Overrides ReadOnly Property Item(ByVal Index As Object) As MAPIFolder
-        Get
-            If TypeOf Index Is String Then
-                For Each f As MAPIFolder In List()
-                    If String.Equals(f.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return f
-                Next
-                Throw New ArgumentException("The operation failed. An object could not be found: " & CStr(Index))
-            End If
-            Return List()(CInt(Index) - 1)
-        End Get
-    End Property
-
-    Public Function Add(ByVal Name As String, Optional ByVal Type As Object = Nothing) As MAPIFolder
-        Return m_app.Session.FolderByPath(If(m_path = "", Name, m_path & "/" & Name), True)
-    End Function
 End Class
 
 Public Class MAPIFolder
@@ -331,12 +274,6 @@ Public Class MAPIFolder
         End Get
     End Property
 
-    Public ReadOnly Property StoreID() As String
-        Get
-            Return Outlook9.Application.ToID(m_app.StorePath)
-        End Get
-    End Property
-
     Public ReadOnly Property Application() As Application
         Get
             Return m_app
@@ -346,12 +283,6 @@ Public Class MAPIFolder
     Public ReadOnly Property Items() As Items
         Get
             Return New Items(Me, Nothing)
-        End Get
-    End Property
-
-    Public ReadOnly Property Folders() As Folders
-        Get
-            Return New Folders(m_app, m_path)
         End Get
     End Property
 

@@ -22,12 +22,6 @@ Public Class ExplorerClass
         m_bars = New Office9.CommandBars(System.IO.Path.Combine(app.StorePath, ".commandbars"))
     End Sub
 
-    Public ReadOnly Property Application() As Application
-        Get
-            Return m_app
-        End Get
-    End Property
-
     Public ReadOnly Property CommandBars() As Office9.CommandBars
         Get
             Return m_bars

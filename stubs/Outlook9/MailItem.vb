@@ -125,17 +125,6 @@ Public Class MimeMessage
         Return mailbox.Trim().Trim(""""c)
     End Function
 
-    ''' <summary>"Name &lt;a@b&gt;" gives Name; a bare address is itself.</summary>
-    Public Shared Function DisplayName(ByVal mailbox As String) As String
-        If mailbox Is Nothing Then Return Nothing
-        Dim i As Integer = mailbox.IndexOf("<"c)
-        If i > 0 Then
-            Dim n As String = mailbox.Substring(0, i).Trim().Trim(""""c).Trim()
-            If n <> "" Then Return n
-        End If
-        Return Address(mailbox)
-    End Function
-
     ''' <summary>The mailboxes of an address list header (commas outside quotes and brackets).</summary>
     Public Shared Function Mailboxes(ByVal value As String) As List(Of String)
         Dim result As New List(Of String)
@@ -235,25 +224,10 @@ Public Class MailItem
         End Get
     End Property
 
-    Public ReadOnly Property Application() As Application
-        Get
-            Return m_app
-        End Get
-    End Property
-
-    Public ReadOnly Property [Class]() As Integer
-        Get
-            Return 43 ' olMail
-        End Get
-    End Property
-
-    Public Property MessageClass() As String
+    Public ReadOnly Property MessageClass() As String
         Get
             Return If(m_message.Header("X-Message-Class"), "IPM.Note")
         End Get
-        Set(ByVal value As String)
-            SetHeader("X-Message-Class", value)
-        End Set
     End Property
 
     Public Property Subject() As String
@@ -283,22 +257,10 @@ Public Class MailItem
         End Set
     End Property
 
-    Public ReadOnly Property SenderName() As String
-        Get
-            Return If(MimeMessage.DisplayName(m_message.Header("From")), "")
-        End Get
-    End Property
-
     ''' <summary>Stand-in side: the sender's address (PR_SENDER_EMAIL_ADDRESS).</summary>
     Public ReadOnly Property SenderEmailAddress() As String
         Get
             Return MimeMessage.Address(m_message.Header("From"))
-        End Get
-    End Property
-
-    Public ReadOnly Property [To]() As String
-        Get
-            Return If(m_message.Header("To"), "")
         End Get
     End Property
 
@@ -399,40 +361,21 @@ Public Class ContactItem
         Next
     End Sub
 
-    Public ReadOnly Property [Class]() As Integer
-        Get
-            Return 40 ' olContact
-        End Get
-    End Property
-
     Public ReadOnly Property MessageClass() As String
         Get
             Return "IPM.Contact"
         End Get
     End Property
 
-    Public Property FullName() As String
+    Public ReadOnly Property FullName() As String
         Get
             Return m_fullName
         End Get
-        Set(ByVal value As String)
-            m_fullName = value
-        End Set
     End Property
 
-    Public Property Email1Address() As String
+    Public ReadOnly Property Email1Address() As String
         Get
             Return m_email
-        End Get
-        Set(ByVal value As String)
-            m_email = value
-        End Set
-    End Property
-
-    ''' <summary>The name shown in a list.</summary>
-    Public ReadOnly Property Subject() As String
-        Get
-            Return m_fullName
         End Get
     End Property
 
@@ -456,7 +399,7 @@ Public Class Recipients
 
     ''' <summary>Adds a recipient: an address, or "Name &lt;address&gt;".</summary>
     Public Function Add(ByVal Name As String) As Recipient
-        Dim r As New Recipient(MimeMessage.DisplayName(Name), MimeMessage.Address(Name))
+        Dim r As New Recipient(MimeMessage.Address(Name))
         m_items.Add(r)
         Return r
     End Function
@@ -469,37 +412,19 @@ Public Class Recipients
         Next
         Return all
     End Function
-
-    Public Sub Remove(ByVal Index As Integer)
-        m_items.RemoveAt(Index - 1)
-    End Sub
 End Class
 
 Public Class Recipient
-    Private ReadOnly m_name As String
     Private ReadOnly m_address As String
     Private m_resolved As Boolean
 
-    Friend Sub New(ByVal name As String, ByVal address As String)
-        m_name = name
+    Friend Sub New(ByVal address As String)
         m_address = address
     End Sub
-
-    Public ReadOnly Property Name() As String
-        Get
-            Return m_name
-        End Get
-    End Property
 
     Public ReadOnly Property Address() As String
         Get
             Return m_address
-        End Get
-    End Property
-
-    Public ReadOnly Property Resolved() As Boolean
-        Get
-            Return m_resolved
         End Get
     End Property
 

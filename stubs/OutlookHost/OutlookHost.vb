@@ -257,12 +257,7 @@ Module OutlookHost
     Private Function Deliver(ByVal file As String, ByVal name As String) As String
         If Not IO.File.Exists(file) Then Return "error no file " & file
         Dim f As Outlook9.MAPIFolder = m_app.Session.FolderByPath(name, True)
-        Dim target As String = Path.Combine(f.FullPath, Path.GetFileName(file))
-        Dim i As Integer = 2
-        While IO.File.Exists(target)
-            target = Path.Combine(f.FullPath, Path.GetFileNameWithoutExtension(file) & "-" & i & Path.GetExtension(file))
-            i += 1
-        End While
+        Dim target As String = Outlook9.Application.FreeName(f.FullPath, Path.GetFileName(file))
         IO.File.Copy(file, target)
         f.ItemArrived(target)
         Return "ok delivered " & f.FolderPath & "/" & Path.GetFileName(target)

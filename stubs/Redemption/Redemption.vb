@@ -10,14 +10,8 @@ Imports System.Runtime.InteropServices
 ''' <summary>The MAPI property tags this stand-in answers (string properties, PT_STRING8).</summary>
 Friend Module Tags
     Public Const PR_SUBJECT As Integer = &H37001E
-    Public Const PR_MESSAGE_CLASS As Integer = &H1A001E
     Public Const PR_TRANSPORT_MESSAGE_HEADERS As Integer = &H7D001E
-    Public Const PR_SENDER_NAME As Integer = &HC1A001E
     Public Const PR_SENDER_EMAIL_ADDRESS As Integer = &HC1F001E
-    Public Const PR_DISPLAY_TO As Integer = &HE04001E
-    Public Const PR_BODY As Integer = &H1000001E
-    Public Const PR_BODY_HTML As Integer = &H1013001E
-    Public Const PR_DISPLAY_NAME As Integer = &H3001001E
     Public Const PR_EMAIL_ADDRESS As Integer = &H3003001E
     Public Const PR_SMTP_ADDRESS As Integer = &H39FE001E
 
@@ -48,13 +42,8 @@ Public Class SafeMailItem
         Get
             Select Case CInt(PropTag)
                 Case PR_SUBJECT : Return OrNothing(m_item.Subject)
-                Case PR_MESSAGE_CLASS : Return m_item.MessageClass
                 Case PR_TRANSPORT_MESSAGE_HEADERS : Return OrNothing(m_item.Message.RawHeaders)
-                Case PR_SENDER_NAME : Return OrNothing(m_item.SenderName)
                 Case PR_SENDER_EMAIL_ADDRESS : Return m_item.SenderEmailAddress
-                Case PR_DISPLAY_TO : Return OrNothing(m_item.To)
-                Case PR_BODY : Return OrNothing(m_item.Body)
-                Case PR_BODY_HTML : Return OrNothing(m_item.HTMLBody)
                 Case Else : Return Nothing
             End Select
         End Get
@@ -78,13 +67,10 @@ Public Class SafeMailItem
         End Set
     End Property
 
-    Public Property HTMLBody() As String
+    Public ReadOnly Property HTMLBody() As String
         Get
             Return m_item.HTMLBody
         End Get
-        Set(ByVal value As String)
-            m_item.HTMLBody = value
-        End Set
     End Property
 
     Public ReadOnly Property Recipients() As SafeRecipients
@@ -145,24 +131,11 @@ Public Class SafeRecipient
         m_recipient = recipient
     End Sub
 
-    Public ReadOnly Property Name() As String
-        Get
-            Return m_recipient.Name
-        End Get
-    End Property
-
-    Public ReadOnly Property Address() As String
-        Get
-            Return m_recipient.Address
-        End Get
-    End Property
-
-    ''' <summary>PR_SMTP_ADDRESS, PR_EMAIL_ADDRESS, PR_DISPLAY_NAME; any other tag is Nothing.</summary>
+    ''' <summary>PR_SMTP_ADDRESS, PR_EMAIL_ADDRESS; any other tag is Nothing.</summary>
     Public ReadOnly Property Fields(ByVal PropTag As Object) As Object
         Get
             Select Case CInt(PropTag)
                 Case PR_SMTP_ADDRESS, PR_EMAIL_ADDRESS : Return OrNothing(m_recipient.Address)
-                Case PR_DISPLAY_NAME : Return OrNothing(m_recipient.Name)
                 Case Else : Return Nothing
             End Select
         End Get
@@ -186,12 +159,6 @@ Public Class SafeContactItem
     Public ReadOnly Property Email1Address() As String
         Get
             Return m_item.Email1Address
-        End Get
-    End Property
-
-    Public ReadOnly Property FullName() As String
-        Get
-            Return m_item.FullName
         End Get
     End Property
 End Class
