@@ -6,7 +6,6 @@
 Imports System
 Imports System.Collections
 Imports System.Collections.Generic
-Imports System.Drawing
 Imports System.IO
 Imports System.Threading
 
@@ -143,7 +142,7 @@ Public Class CommandBar
 
     Friend Sub New(ByVal parent As CommandBars)
         m_parent = parent
-        m_controls = New CommandBarControls(Me)
+        m_controls = New CommandBarControls()
     End Sub
 
     Friend Sub Load(ByVal name As String, ByVal visible As Boolean, ByVal position As MsoBarPosition)
@@ -200,11 +199,8 @@ End Class
 Public Class CommandBarControls
     Inherits NamedList(Of CommandBarControl)
 
-    Private ReadOnly m_owner As Object
-
-    Friend Sub New(ByVal owner As Object)
+    Friend Sub New()
         MyBase.New("control", Function(ctl As CommandBarControl) ctl.Caption)
-        m_owner = owner
     End Sub
 
     Public Function Add(Optional ByVal Type As Object = Nothing, Optional ByVal Id As Object = Nothing, Optional ByVal Parameter As Object = Nothing, Optional ByVal Before As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBarControl
@@ -227,7 +223,6 @@ Public MustInherit Class CommandBarControl
     Private m_caption As String = ""
     Private m_enabled As Boolean = True
     Private m_visible As Boolean = True
-    Private m_tooltip As String = ""
 
     Public Property Caption() As String
         Get
@@ -256,15 +251,6 @@ Public MustInherit Class CommandBarControl
         End Set
     End Property
 
-    Public Property TooltipText() As String
-        Get
-            Return m_tooltip
-        End Get
-        Set(ByVal value As String)
-            m_tooltip = value : CommandBars.Changed()
-        End Set
-    End Property
-
     ''' <summary>Runs the control as a click would.</summary>
     Public MustOverride Sub Execute()
 End Class
@@ -274,16 +260,7 @@ Public Delegate Sub _CommandBarButtonEvents_ClickEventHandler(ByVal Ctrl As Comm
 Public Class CommandBarButton
     Inherits CommandBarControl
 
-    Private m_face As Image
-
     Public Event Click As _CommandBarButtonEvents_ClickEventHandler
-
-    ''' <summary>Host side: the face pasted from the clipboard, or Nothing.</summary>
-    Public ReadOnly Property FaceImage() As Image
-        Get
-            Return m_face
-        End Get
-    End Property
 
     Public Overrides Sub Execute()
         Dim cancel As Boolean = False
@@ -294,7 +271,7 @@ End Class
 Public Class CommandBarPopup
     Inherits CommandBarControl
 
-    Private ReadOnly m_controls As New CommandBarControls(Me)
+    Private ReadOnly m_controls As New CommandBarControls()
 
     Public ReadOnly Property Controls() As CommandBarControls
         Get

@@ -248,13 +248,10 @@ Public Class MailItem
         End Set
     End Property
 
-    Public Property HTMLBody() As String
+    Public ReadOnly Property HTMLBody() As String
         Get
             Return m_htmlBody
         End Get
-        Set(ByVal value As String)
-            m_htmlBody = value
-        End Set
     End Property
 
     ''' <summary>Stand-in side: the sender's address (PR_SENDER_EMAIL_ADDRESS).</summary>
@@ -351,7 +348,6 @@ Public Class ContactItem
 
     Friend Sub New(ByVal app As Application, ByVal folder As MAPIFolder, ByVal file As String)
         MyBase.New(app, folder, file)
-        If file Is Nothing Then Return
         For Each line As String In System.IO.File.ReadAllLines(file)
             Dim colon As Integer = line.IndexOf(":"c)
             If colon < 0 Then Continue For
@@ -416,7 +412,6 @@ End Class
 
 Public Class Recipient
     Private ReadOnly m_address As String
-    Private m_resolved As Boolean
 
     Friend Sub New(ByVal address As String)
         m_address = address
@@ -430,7 +425,6 @@ Public Class Recipient
 
     ''' <summary>An SMTP address (with an @) resolves.</summary>
     Public Function Resolve() As Boolean
-        m_resolved = m_address IsNot Nothing AndAlso m_address.Contains("@")
-        Return m_resolved
+        Return m_address IsNot Nothing AndAlso m_address.Contains("@")
     End Function
 End Class

@@ -62,13 +62,11 @@ Public Class ExplorerForm
             Next
             result = popup
         Else
-            Dim face As Image = DirectCast(c, Office9.CommandBarButton).FaceImage
-            If inMenu Then result = New ToolStripMenuItem(c.Caption, face) Else result = New ToolStripButton(c.Caption, face)
+            If inMenu Then result = New ToolStripMenuItem(c.Caption) Else result = New ToolStripButton(c.Caption)
             AddHandler result.Click, Sub(s As Object, e As EventArgs) c.Execute()
         End If
         result.Enabled = c.Enabled
         result.Available = c.Visible
-        result.ToolTipText = c.TooltipText
         Return result
     End Function
 End Class
