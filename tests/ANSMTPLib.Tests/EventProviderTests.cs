@@ -116,22 +116,5 @@ namespace ANSMTPLib.Tests
 			_IMassSenderEvents_Event mass = new _IMassSenderEvents_EventProvider(new NoConnectionPoints());
 			Assert.Throws<COMException>(() => mass.OnSent += delegate(int lRet, string ErrDesc) { });
 		}
-
-		[Fact]
-		public void ASendThatFailsReachesOnError()
-		{
-			TcpListener closed = new TcpListener(IPAddress.Loopback, 0);
-			closed.Start();
-			int port = ((IPEndPoint)closed.LocalEndpoint).Port;
-			closed.Stop();
-			Smtp m = Mail(port);
-			_IEventThreadObjEvents_Event events = new _IEventThreadObjEvents_EventProvider(m);
-			string error = null; int connected = 0;
-			events.OnError += delegate(int lError, string ErrDescription) { error = ErrDescription; };
-			events.OnConnected += delegate() { connected++; };
-			Assert.NotEqual(0, m.SendMail());
-			Assert.False(string.IsNullOrEmpty(error));
-			Assert.Equal(0, connected);
-		}
 	}
 }

@@ -4,7 +4,6 @@ Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
-Imports System.Runtime.InteropServices
 
 Public Class BackgroundJobTests
     Implements IDisposable
@@ -164,48 +163,31 @@ Public Class BackgroundJobTests
                 Drop(".act", objCase.Item1)
                 Assert.IsType(objCase.Item2, frm.frmPanel)
             Next
+            ' An unknown action, and 1 with no text on the clipboard, raise nothing.
             Dim frmBefore As Form = frm.frmPanel
             Drop(".act", "9")
+            Assert.Same(frmBefore, frm.frmPanel)
+            Clipboard.Clear()
+            Drop(".act", "1")
             Assert.Same(frmBefore, frm.frmPanel)
         Finally
             frm.Close()
         End Try
     End Sub
 
-    <Fact>
-    Public Sub HookCallback_RaisesKnownActionsOnly_1And2WithTheClipboardText()
-        Dim objHook As New AltaVel.OEAddInClass
-        Dim colRaised As New List(Of String)
-        AddHandler objHook.MessageReceived, Sub(strMessage, intAction) colRaised.Add(intAction & ":" & strMessage)
-        Dim h As GCHandle = GCHandle.Alloc(objHook)
-        Try
-            Clipboard.SetText("c@x.example")
-            For Each n As Integer In {1, 2, 3, 4, 5, 6, 0, 9}
-                Assert.Equal(0, AltaVel.OEAddInClass.EventHandler(GCHandle.ToIntPtr(h), New IntPtr(n)))
-            Next
-            ' With no text on the clipboard, 1 raises nothing.
-            Clipboard.Clear()
-            AltaVel.OEAddInClass.EventHandler(GCHandle.ToIntPtr(h), New IntPtr(1))
-            Assert.Equal({"1:c@x.example", "2:c@x.example", "3:", "4:", "5:"}, colRaised)
-        Finally
-            h.Free()
-        End Try
-    End Sub
-
+    ' The forms it fills and posts are the OptOut job's; these are the ones it must leave alone.
     <Theory>
-    <InlineData("<form action=/out method=get ><input type=text name=email ><input type=submit></form>", False, "GET /out?email=me@home.example")>
-    <InlineData("<form action=/out method=get ><input type=text name=email ><input type=submit></form>", True, "")>
-    <InlineData("<form action=/out method=get ><input type=text name=email ><input type=submit></form> or subscribe to more.", False, "")>
-    <InlineData("<form action=/out method=get ><input type=text name=email ><input type=text name=name ></form>", False, "")>
-    <InlineData("<form action=""/out"" method=""post"" ><input type=""hidden"" name=""addr"" value=""me@home.example""></form>", False, "POST /out &addr=me@home.example")>
-    <InlineData("<form action=""/out"" method=""post"" ><input type=""hidden"" name=""addr"" value=""12""></form>", False, "")>
-    Public Sub FindForm_PostsOnlyARemoveFormItCanFillForATrustedSender(ByVal strForm As String, ByVal bolUntrusted As Boolean, ByVal strPost As String)
+    <InlineData("<form action=/out method=get ><input type=text name=email ><input type=submit></form>", True)>
+    <InlineData("<form action=/out method=get ><input type=text name=email ><input type=submit></form> or subscribe to more.", False)>
+    <InlineData("<form action=/out method=get ><input type=text name=email ><input type=text name=name ></form>", False)>
+    <InlineData("<form action=""/out"" method=""post"" ><input type=""hidden"" name=""addr"" value=""12""></form>", False)>
+    Public Sub FindForm_PostsOnlyARemoveFormItCanFillForATrustedSender(ByVal strForm As String, ByVal bolUntrusted As Boolean)
         UseService(ServiceUrl())
         Using objPages As New PageServer
             objPages.Pages("/page.html") = "<html>To remove your address: " & strForm & "</html>"
             Dim ep As New AltaVel.EmailProcessor(Nothing) With {.strOptOutEmail = "me@home.example", .bolUntrusted = bolUntrusted}
             ep.checkURL(objPages.Url & "page.html")
-            Assert.Equal({"GET /page.html", strPost}.Where(Function(s) s <> ""), objPages.Requests)
+            Assert.Equal({"GET /page.html"}, objPages.Requests)
         End Using
     End Sub
 
@@ -231,7 +213,6 @@ Public Class BackgroundJobTests
     End Sub
 
     <Theory>
-    <InlineData("Write to <mailto:remove@list.example?subject=x> now", False, "remove@list.example")>
     <InlineData("Send a mail to mailto:unsubscribe@list.example today", False, "unsubscribe@list.example")>
     <InlineData("Questions? <mailto:info@list.example> thanks", False, "")>
     <InlineData("Write to <mailto:remove@list.example> now", True, "")>

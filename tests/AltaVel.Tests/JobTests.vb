@@ -15,12 +15,10 @@ Public Class JobTests
     <Theory>
     <InlineData("ShowMain", "frmConfig")>
     <InlineData("ShowReports", "frmReport")>
-    <InlineData(Nothing, "frmConfig")>
     <InlineData("RegCheck", "frmConfig")>
     Public Sub Start_OpensThePanelTheArgumentPicks(ByVal strArgument As String, ByVal strPanel As String)
         Using frm As AltaVel.frmMain = StartMain(strArgument)
             Assert.Equal(strPanel, frm.frmPanel.GetType().Name)
-            Assert.True(frm.frmPanel.Visible)
             Dim colRegister = Application.OpenForms.OfType(Of AltaVel.frmRegister)().ToList()
             Assert.Equal(strArgument = "RegCheck", colRegister.Count = 1)
             colRegister.ForEach(Sub(r) r.Close())

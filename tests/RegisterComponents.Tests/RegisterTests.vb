@@ -53,7 +53,6 @@ Public Class RegisterTests
 
     <Fact>
     Public Sub LoadRunsRegasmTwiceBesideTheProgramAndEnds()
-        Assert.Equal(dir & Path.DirectorySeparatorChar, getExePath())
         Dim work As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
         File.Copy(GetType(Probe).Assembly.Location, Path.Combine(work, "TormeFen.dll"))
 

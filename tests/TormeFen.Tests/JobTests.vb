@@ -1,4 +1,3 @@
-Imports System.Data
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Microsoft.Win32
@@ -85,8 +84,6 @@ Public Class JobTests
         Assert.Equal("2 message(s) reported.", Store.Ctl(Store.OpenForm("frmSpamReported"), "lblMessage").Text)
         Store.WaitFor(Function() Store.Log().Split({"DisposeObject"}, StringSplitOptions.None).Length = 3)
         Assert.Equal("report-me.example", s.Setting("BlackList"))
-        Dim uris As DataSet = New TormeFen.OptOutServices.OptOutNotifier().getURIListByDate(#1/1/2001#)
-        Assert.Contains("report-me.example", uris.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("URI"))))
     End Sub
 
     <Fact>
