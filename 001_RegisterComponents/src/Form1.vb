@@ -105,6 +105,8 @@ Public Class Form1
         Dim StartedProcess As New Process
 
         StartedProcess.EnableRaisingEvents = True
+        ' Exited is raised on the form's thread, so its handler may close the form.
+        StartedProcess.SynchronizingObject = Me
         AddHandler StartedProcess.Exited, AddressOf Me.OnProcess2Exit
 
         StartedProcess.StartInfo.FileName = Path
@@ -136,9 +138,11 @@ Public Class Form1
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        StartProcess1(getExePath & "Regasm.exe", "TormeFen.dll")
-        ' Neither call waits for its tool to finish, so both runs can overlap.
-        StartProcess2(getExePath & "Regasm.exe", "TormeFen.dll /codebase")
+        ' The DLL is named by its full path beside the program, whatever the working directory.
+        StartProcess1(getExePath & "Regasm.exe", """" & getExePath & "TormeFen.dll""")
+        ' Neither call waits for its tool to finish, so both runs can overlap; after a failed
+        ' first call the form is closed already.
+        If Not bolFailed Then StartProcess2(getExePath & "Regasm.exe", """" & getExePath & "TormeFen.dll"" /codebase")
 
     End Sub
 

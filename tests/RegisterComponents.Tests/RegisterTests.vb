@@ -53,10 +53,10 @@ Public Class RegisterTests
 
     <Fact>
     Public Sub LoadRunsRegasmTwiceBesideTheProgramAndEnds()
-        Dim work As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
-        File.Copy(GetType(Probe).Assembly.Location, Path.Combine(work, "TormeFen.dll"))
+        ' Started from another folder, as a shortcut does: the DLL beside the program is registered.
+        File.Copy(GetType(Probe).Assembly.Location, Path.Combine(dir, "TormeFen.dll"), True)
 
-        Assert.Equal("", ShowForm1(work))
+        Assert.Equal("", ShowForm1(Path.GetTempPath()))
 
         ' The form ends once the /codebase run has exited; the first run, which nothing waits for,
         ' may still be saving: both have ended before what they registered is read.
