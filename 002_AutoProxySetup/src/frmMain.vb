@@ -33,9 +33,9 @@ Public Class frmMain
         End If
     End Sub
 
-    ' Save the registry
-    Public Sub saveRegSetting(ByVal strSubKey As String, _
-     ByVal strValue As Object)
+    ' Save the registry; True once the value is written.
+    Public Function saveRegSetting(ByVal strSubKey As String, _
+     ByVal strValue As Object) As Boolean
         ' Define variables.
         Dim objRegKey As Microsoft.Win32.RegistryKey
         Dim objSubKey As Microsoft.Win32.RegistryKey
@@ -46,11 +46,15 @@ Public Class frmMain
             objSubKey = objRegKey.CreateSubKey("SellaRa")
             ' Write a new registry value.
             objSubKey.SetValue(strSubKey, strValue)
+            Return True
         Catch ex As Exception
             ' Handle any error.
             MsgBox("Error: " & Err.Description)
+        Finally
+            If objSubKey IsNot Nothing Then objSubKey.Close()
+            If objRegKey IsNot Nothing Then objRegKey.Close()
         End Try
-    End Sub
+    End Function
 
     ' Get the registry
     Public Function getRegSetting(ByVal strSubKey As String) As Object
@@ -66,6 +70,7 @@ Public Class frmMain
             If objSubKey Is Nothing Then Return Nothing
             ' If getValue returns nothing, the key value is not present.
             objValue = objSubKey.GetValue(strSubKey)
+            objSubKey.Close()
 
             Return objValue
 
@@ -82,12 +87,11 @@ Public Class frmMain
             ' The button is disabled after one save, so the setting cannot be flipped back in this
             ' session.
             cmdGo.Enabled = False
-            saveRegSetting("DisableProxySetup", "False")
-            lblInfo.Text = "SellaRa Auto Proxy Setup has been enabled.  The next time you run SellaRa, all mail accounts will be setup to filter email through SellaRa."
+            ' The label reports the change only once it is saved.
+            If saveRegSetting("DisableProxySetup", "False") Then lblInfo.Text = "SellaRa Auto Proxy Setup has been enabled.  The next time you run SellaRa, all mail accounts will be setup to filter email through SellaRa."
         Else
             cmdGo.Enabled = False
-            lblInfo.Text = "SellaRa Auto Proxy Setup has been disabled.  SellaRa will not attempt to change mail server settings unless you re-enable Auto Proxy Setup by running this application again."
-            saveRegSetting("DisableProxySetup", "True")
+            If saveRegSetting("DisableProxySetup", "True") Then lblInfo.Text = "SellaRa Auto Proxy Setup has been disabled.  SellaRa will not attempt to change mail server settings unless you re-enable Auto Proxy Setup by running this application again."
         End If
     End Sub
 End Class
