@@ -54,7 +54,9 @@ Public Class frmBlocked
                 frmAddEditWhiteList.ShowDialog()
                 ' Cancel leaves strEmail equal to the old item, so nothing is saved.
                 If frmAddEditWhiteList.strEmail <> strWhiteListItem And lstBlackList.FindString(frmAddEditWhiteList.strEmail) = -1 Then
-                    strBlackList = Replace(strBlackList, strWhiteListItem, frmAddEditWhiteList.strEmail)
+                    ' Wrapped in "^" so only the whole entry matches, not a part of another one.
+                    strBlackList = Replace("^" & strBlackList & "^", "^" & strWhiteListItem & "^", "^" & frmAddEditWhiteList.strEmail & "^", , 1)
+                    strBlackList = Mid(strBlackList, 2, Len(strBlackList) - 2)
                     saveRegSetting("BlackList", strBlackList)
 
                     Me.lstBlackList.Items(Me.lstBlackList.SelectedIndex) = frmAddEditWhiteList.strEmail
@@ -78,11 +80,10 @@ Public Class frmBlocked
                 regChars = InStr(strBlackList, "^")
                 ' Without a "^" the setting holds only one entry, so it is cleared outright.
                 If regChars <> 0 Then
-                    ' The two forms cover where the entry sits. With "a^b^c", removing "b"
-                    ' matches "b^" and gives "a^c". Removing "c" misses "c^", then matches
-                    ' "^c" and gives "a^b".
-                    strBlackList = Replace(strBlackList, lstBlackList.SelectedItem & "^", "")
-                    strBlackList = Replace(strBlackList, "^" & lstBlackList.SelectedItem, "")
+                    ' Wrapped in "^" so only the whole entry matches wherever it sits. With
+                    ' "a^b^c", removing "b" matches "^b^" and gives "a^c"; removing "c" gives "a^b".
+                    strBlackList = Replace("^" & strBlackList & "^", "^" & lstBlackList.SelectedItem & "^", "^", , 1)
+                    strBlackList = Mid(strBlackList, 2, Len(strBlackList) - 2)
                     saveRegSetting("BlackList", strBlackList)
                 Else
                     saveRegSetting("BlackList", "")

@@ -158,8 +158,9 @@ Public Class frmConfig
             ' outright.
             If InStr(strOld, "^") Then
 
-                strOld = Replace(strOld, lstSecondary.SelectedItem & "^", "")
-                strOld = Replace(strOld, "^" & lstSecondary.SelectedItem, "")
+                ' Wrapped in "^" so only the whole entry matches, not the end of another one.
+                strOld = Replace("^" & strOld & "^", "^" & lstSecondary.SelectedItem & "^", "^", , 1)
+                strOld = Mid(strOld, 2, Len(strOld) - 2)
 
                 saveRegSetting("SeconaryEmailList", strOld)
             Else

@@ -55,7 +55,9 @@ Public Class frmSafeList
                 ' Rewrites only when the address was changed and the new one is not already
                 ' listed.
                 If frmAddEditWL.strEmail <> strEmailItem And lstWhiteList.FindString(frmAddEditWL.strEmail) = -1 Then
-                    strWhiteList = Replace(strWhiteList, strEmailItem, frmAddEditWL.strEmail)
+                    ' Wrapped in "^" so only the whole entry matches, not a part of another one.
+                    strWhiteList = Replace("^" & strWhiteList & "^", "^" & strEmailItem & "^", "^" & frmAddEditWL.strEmail & "^", , 1)
+                    strWhiteList = Mid(strWhiteList, 2, Len(strWhiteList) - 2)
                     saveRegSetting("WhiteList", strWhiteList)
 
                     ' Update ListBox
@@ -81,11 +83,10 @@ Public Class frmSafeList
                 ' InStr gives the position of "^", and any nonzero position counts as true.
                 ' Without "^" only one address is stored, so the setting is simply cleared.
                 If InStr(strWhiteList, "^") Then
-                    ' The first Replace drops an entry with the separator after it. The second
-                    ' covers the last entry, which has the separator before it. From "a^b^c",
-                    ' removing "b" leaves "a^c" and removing "c" leaves "a^b".
-                    strWhiteList = Replace(strWhiteList, lstWhiteList.SelectedItem & "^", "")
-                    strWhiteList = Replace(strWhiteList, "^" & lstWhiteList.SelectedItem, "")
+                    ' Wrapped in "^" so only the whole entry matches wherever it sits. From
+                    ' "a^b^c", removing "b" leaves "a^c" and removing "c" leaves "a^b".
+                    strWhiteList = Replace("^" & strWhiteList & "^", "^" & lstWhiteList.SelectedItem & "^", "^", , 1)
+                    strWhiteList = Mid(strWhiteList, 2, Len(strWhiteList) - 2)
                     saveRegSetting("WhiteList", strWhiteList)
                 Else
                     saveRegSetting("WhiteList", "")

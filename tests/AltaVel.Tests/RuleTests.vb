@@ -6,6 +6,7 @@ Public Class RuleTests
     <Theory>
     <InlineData("a@x.example^b@x.example^c@x.example", 2, "a@x.example^b@x.example")>
     <InlineData("a@x.example", 0, "")>
+    <InlineData("x.example^a@x.example^b@y.example", 0, "a@x.example^b@y.example")>
     Public Sub ListEdits_RemovingAnAddressKeepsTheCaretFormat(ByVal strList As String, ByVal intIndex As Integer, ByVal strLeft As String)
         Seed("SeconaryEmailList", strList)
         Using frm As New AltaVel.frmConfig
@@ -14,6 +15,22 @@ Public Class RuleTests
             Click(frm, "cmdRemove")
             Assert.Equal(strLeft, Stored("SeconaryEmailList"))
             Assert.Equal(If(strLeft = "", New String() {}, strLeft.Split("^"c)), Find(Of ListBox)(frm, "lstSecondary").Items.Cast(Of String)())
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("frmBlocked", "BlackList", "lstBlackList", "cmdEditBlack", "cmdRemoveBlack")>
+    <InlineData("frmSafeList", "WhiteList", "lstWhiteList", "cmdEdit", "cmdRemove")>
+    Public Sub ListEdits_ChangeOnlyTheWholeEntry(ByVal strForm As String, ByVal strSetting As String, ByVal strList As String, ByVal strEdit As String, ByVal strRemove As String)
+        Seed(strSetting, "x.example^a@x.example^b@y.example")
+        Using frm As Form = CType(Activator.CreateInstance(GetType(AltaVel.frmMain).Assembly.GetType("AltaVel." & strForm)), Form), dlg As New Dialogs(Dialogs.Typing("y.example"))
+            frm.Show()
+            Find(Of ListBox)(frm, strList).SelectedIndex = 0
+            Click(frm, strEdit)
+            Assert.Equal("y.example^a@x.example^b@y.example", Stored(strSetting))
+            Find(Of ListBox)(frm, strList).SelectedIndex = 0
+            Click(frm, strRemove)
+            Assert.Equal("a@x.example^b@y.example", Stored(strSetting))
         End Using
     End Sub
 
