@@ -358,7 +358,7 @@ Public Class EmailProcessor
                     intSpace = intQuote
                 End If
                 intCR = InStr(strSN, Chr(10))
-                If intCR > intSpace And Not intSpace = 0 Then
+                If (intCR > intSpace Or intCR = 0) And Not intSpace = 0 Then
                     intScreenEnd = intSpace
                 Else
                     intScreenEnd = intCR
@@ -406,10 +406,12 @@ Public Class EmailProcessor
 
         Try
 
-            strRequestHost = objRequest.RequestUri.Host
+            ' Address is the URI the page came from, after any redirect.
+            Dim objPageUri As Uri = CType(objRequest, HttpWebRequest).Address
+            strRequestHost = objPageUri.Host
 
-            If objRequest.RequestUri.Port <> 80 Then
-                strRequestHost = strRequestHost & ":" & objRequest.RequestUri.Port
+            If objPageUri.Port <> 80 Then
+                strRequestHost = strRequestHost & ":" & objPageUri.Port
             End If
 
             If InStr(LCase(strAction), "http:") <> Nothing Then
@@ -425,7 +427,7 @@ Public Class EmailProcessor
 
             Else
                 Dim strPost As String
-                strPost = Mid(objRequest.RequestUri.LocalPath, 1, InStrRev(objRequest.RequestUri.LocalPath, "/"))
+                strPost = Mid(objPageUri.LocalPath, 1, InStrRev(objPageUri.LocalPath, "/"))
                 strPostURL = "http://" & strRequestHost & strPost & strAction
             End If
 
@@ -613,10 +615,10 @@ Public Class EmailProcessor
         Try
 
             Dim strAddr As String = New String(vbNullChar, 512 + 1)
-            InternetGetConnectedStateEx(dwFlags, strAddr, 512, 0)
+            Dim bolResult As Boolean = InternetGetConnectedStateEx(dwFlags, strAddr, 512, 0)
 
             retVal = InStr(strAddr, vbNullChar)
-            If retVal > 0 Then
+            If bolResult Then
                 isConnected = True
             Else
                 isConnected = False

@@ -188,8 +188,9 @@ Public Class OEAddInClass
 
         Catch ex As Exception
 
-            ' After an exception, the hook receives Nothing.
+            ' After an exception, the hook receives the message unchanged.
             DebugWriter("Error OEAddInClass_NewMailHandler", ex.ToString)
+            Return strData
 
         End Try
 

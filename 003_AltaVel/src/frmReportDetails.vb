@@ -34,9 +34,14 @@ Public Class frmReportDetails
     ''' <param name="e">LinkClickedEventArgs provides information for the LinkClicked event.</param>
     Private Sub rchSpamReport_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles rchSpamReport.LinkClicked
         Try
-            ' Hands the link text to the shell, which opens it in the default browser. A failure
-            ' is only logged.
-            System.Diagnostics.Process.Start(e.LinkText)
+            ' Hands a web or mail link to the shell, which opens it in the default browser; any
+            ' other target is not opened. A failure is only logged.
+            Dim objLink As Uri = Nothing
+            ' A link without a scheme, such as "www.example.com", is a web address.
+            If Not Uri.TryCreate(e.LinkText, UriKind.Absolute, objLink) Then Uri.TryCreate("http://" & e.LinkText, UriKind.Absolute, objLink)
+            If Not objLink Is Nothing AndAlso (objLink.Scheme = Uri.UriSchemeHttp OrElse objLink.Scheme = Uri.UriSchemeHttps OrElse objLink.Scheme = Uri.UriSchemeMailto) Then
+                System.Diagnostics.Process.Start(objLink.AbsoluteUri)
+            End If
         Catch myException As Exception
             DebugWriter("Error frmReportDetails_rchSpamReport_LinkClicked", myException.ToString)
         End Try

@@ -192,6 +192,34 @@ Public Class BackgroundJobTests
     End Sub
 
     <Fact>
+    Public Sub OptOut_EndsALinkAtTheSpaceAfterItAndPostsBesideThePageItRedirectsTo()
+        UseService(ServiceUrl())
+        Using objPages As New PageServer
+            objPages.Pages("/go") = "/list/page.html"
+            objPages.Pages("/list/page.html") = "<html>To remove your address: <form action=out method=get ><input type=text name=email ><input type=submit></form></html>"
+            Dim ep As New AltaVel.EmailProcessor(Nothing) With {.strOptOutEmail = "me@home.example"}
+            ep.parseTextData("Stop at " & objPages.Url & "go today")
+            Assert.Equal({"GET /go", "GET /list/page.html", "GET /list/out?email=me@home.example"}, objPages.Requests)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Hook_NewMailComesBackUnchangedWhenTheURIListCannotBeRead()
+        File.WriteAllText(Path.Combine(ExeFolder, "urilist.dst"), "<dstURI><UR><ID>1</ID>")
+        Seed("URIUpdateDate", Now.ToShortDateString)
+        Seed("MemberStatusID", "1")
+        ModFunctions().GetField("mobjdstViolators").SetValue(Nothing, Nothing)
+        Dim h As Runtime.InteropServices.GCHandle = Runtime.InteropServices.GCHandle.Alloc(New AltaVel.OEAddInClass)
+        Try
+            Dim strMail As String = Message("pal@good.example", "lunch")
+            Assert.Equal(strMail, AltaVel.OEAddInClass.NewMailHandler(Runtime.InteropServices.GCHandle.ToIntPtr(h), strMail))
+        Finally
+            h.Free()
+            File.Delete(Path.Combine(ExeFolder, "urilist.dst"))
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FindForm_WithoutAFormRecordsTheOptOutOnlyWhenThePageNamesTheAddress()
         UseService(ServiceUrl())
         Dim objService As New AltaVel.OptOutServices.OptOutNotifier
@@ -236,7 +264,7 @@ Public Class BackgroundJobTests
 
 End Class
 
-''' <summary>A loopback page server: answers each path from Pages (else "ok") and records each request.</summary>
+''' <summary>A loopback page server: answers each path from Pages (else "ok"; a page that is a path redirects there) and records each request.</summary>
 Public Class PageServer
     Implements IDisposable
 
@@ -269,6 +297,7 @@ Public Class PageServer
         End SyncLock
         Dim strPage As String = Nothing
         If Not Pages.TryGetValue(ctx.Request.Url.AbsolutePath, strPage) Then strPage = "<html>ok</html>"
+        If strPage.StartsWith("/") Then ctx.Response.Redirect(Url & strPage.Substring(1))
         Dim b As Byte() = Text.Encoding.ASCII.GetBytes(strPage)
         ctx.Response.ContentType = "text/html"
         ctx.Response.OutputStream.Write(b, 0, b.Length)
