@@ -64,7 +64,8 @@ Public Class EmailProcessor
                     intCountProcessed = intCountProcessed + 1
                     Call saveRegSetting("EmailsProcessed", intCountProcessed)
                     Application.DoEvents()
-                Catch
+                Catch ex As Exception
+                    DebugWriter("Error EmailProcessor_ProcessEmail", ex.ToString)
                 End Try
             Next
         Catch ex As Exception
@@ -112,6 +113,9 @@ Public Class EmailProcessor
 
         Catch ex As Exception
             DebugWriter("Error EmailProcessor_CheckURL", ex.ToString)
+            If Not objHTTPReply Is Nothing Then
+                objHTTPReply.Close()
+            End If
             If Not objHTTPRequest Is Nothing Then
                 aryBadURL.Add(objHTTPRequest.RequestUri.Host)
             End If
@@ -204,6 +208,9 @@ Public Class EmailProcessor
                 intEnd = InStr(strForm, "</form>")
                 If intEnd = 0 Then
                     intEnd = InStr(strForm, "</html>")
+                End If
+                If intEnd = 0 Then
+                    intEnd = Len(strForm)
                 End If
                 strForm = LCase(Mid(strForm, 1, intEnd))
                 aryForm = strForm.Split("<")
@@ -304,7 +311,7 @@ Public Class EmailProcessor
 
                 ElseIf intCount = 0 Then
                     For intPos = 0 To aryHidden.Count - 1
-                        If InStr(aryHidden(intPos), strOptOutEmail) > 0 Then
+                        If InStr(aryHidden(intPos), LCase(strOptOutEmail)) > 0 Then
                             bolFound = True
                         End If
                     Next
@@ -319,7 +326,7 @@ Public Class EmailProcessor
                     End If
                 End If
             Else
-                If InStr(strData, strOptOutEmail) <> Nothing Then
+                If InStr(strData, LCase(strOptOutEmail)) <> Nothing Then
                     Call recordOptOut(2, strRealURL)
                 End If
             End If
@@ -403,6 +410,7 @@ Public Class EmailProcessor
         Dim intPortLoc As Integer
         Dim strRequestHost As String
         Dim strPostURL As String
+        Dim objHTTPReply As HttpWebResponse
 
         Try
 
@@ -432,11 +440,12 @@ Public Class EmailProcessor
             End If
 
             If strInput <> "" Then
-                strPostData = strInput & "=" & strOptOutEmail
+                strPostData = strInput & "=" & HttpUtility.UrlEncode(strOptOutEmail)
             End If
 
             For intLoop = 0 To aryHiddenList.Count - 1
-                strPostData = strPostData & "&" & aryHiddenList(intLoop)
+                Dim aryHiddenField() As String = Split(aryHiddenList(intLoop), "=", 2)
+                strPostData = strPostData & "&" & aryHiddenField(0) & "=" & HttpUtility.UrlEncode(aryHiddenField(1))
             Next
 
             Dim bPostData() As Byte = objASCII.GetBytes(strPostData)
@@ -456,7 +465,7 @@ Public Class EmailProcessor
                     objHTTPStream.Close()
             End Select
 
-            Dim objHTTPReply As HttpWebResponse = CType(objHTTPRequest.GetResponse(), HttpWebResponse)
+            objHTTPReply = CType(objHTTPRequest.GetResponse(), HttpWebResponse)
             Dim objHTTPStream1 As Stream = objHTTPReply.GetResponseStream()
             Dim objHTTPRead As StreamReader = New StreamReader(objHTTPStream1)
             Dim strReadData As String = objHTTPRead.ReadToEnd
@@ -471,6 +480,9 @@ Public Class EmailProcessor
             Application.DoEvents()
         Catch ex As Exception
             DebugWriter("Error EmailProcessor_PostOptOut", ex.ToString)
+            If Not objHTTPReply Is Nothing Then
+                objHTTPReply.Close()
+            End If
 
         End Try
 

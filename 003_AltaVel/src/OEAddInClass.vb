@@ -9,6 +9,7 @@ Public Class OEAddInClass
 
     Private mhDelegate As GCHandle
     Private mhDelegateNewMail As GCHandle
+    Private mhInstance As GCHandle
 
     <DllImport("ExpressHook", EntryPoint:="EnableAddin", CharSet:=CharSet.Auto, SetLastError:=True)> _
     Private Overloads Shared Function EnableAddin(ByVal pEventHandler As HookCallBack, ByVal phInstance As IntPtr, ByVal pNewMail As NewMail) As Integer
@@ -28,8 +29,6 @@ Public Class OEAddInClass
 
         Try
 
-            Dim hInstance As GCHandle
-
             ' Both delegates are kept in fields and held by GCHandles so the collector cannot
             ' reclaim them while the native hook still calls through them.
             mpFunction = AddressOf EventHandler
@@ -38,10 +37,10 @@ Public Class OEAddInClass
             mhDelegateNewMail = GCHandle.Alloc(mpNewMail)
 
             'you have to use GCHandle to allow call from unmanaged dll to a managed sub/function
-            hInstance = GCHandle.Alloc(Me)
+            mhInstance = GCHandle.Alloc(Me)
             ' The handle to this object goes to the hook as an IntPtr. The hook passes it back as
             ' pInstance, and the Shared handlers turn it back into this instance.
-            EnableAddin(mpFunction, GCHandle.op_Explicit(hInstance), mpNewMail)
+            EnableAddin(mpFunction, GCHandle.op_Explicit(mhInstance), mpNewMail)
 
         Catch ex As Exception
 
@@ -54,11 +53,12 @@ Public Class OEAddInClass
 
         Try
 
-            ' The hook is disabled before the delegate handles are freed, so it stops calling in
-            ' before the delegates can be collected.
+            ' The hook is disabled before the handles are freed, so it stops calling in
+            ' before the delegates and this instance can be collected.
             DisableAddin()
             mhDelegate.Free()
             mhDelegateNewMail.Free()
+            mhInstance.Free()
 
         Catch ex As Exception
 

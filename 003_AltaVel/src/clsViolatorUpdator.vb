@@ -115,6 +115,8 @@ Public Class clsViolatorUpdator
         Catch ex As Exception
             DebugWriter("Error Cleanser_updateURIList", ex.ToString)
             If System.IO.File.Exists(getExePath() & "urilist.dst") Then
+                ' Emptied first, as a failed merge may have left the file's rows in it.
+                dstNew.Clear()
                 dstNew.ReadXml(getExePath() & "urilist.dst")
                 Me.CallBackMethod(dstNew)
             Else
@@ -133,6 +135,8 @@ Public Class clsViolatorUpdator
             frm3.objAlert.Message = vbLf & "1 Spam Found"
             ' Modal; blocks the calling thread until the form closes.
             frm3.ShowDialog()
+            frm3.Dispose()
+            alert.Dispose()
             frm3 = Nothing
         Catch ex As Exception
             DebugWriter("Error clsViolatorUpdator_ShowSpamAlert", ex.ToString)
@@ -234,6 +238,8 @@ Public Class clsViolatorUpdator
         Catch ex As Exception
             DebugWriter("Error Cleanser_GetURIListThread", ex.ToString)
             If System.IO.File.Exists(getExePath() & "urilist.dst") Then
+                ' Emptied first, as a failed merge may have left the file's rows in it.
+                dstNew.Clear()
                 dstNew.ReadXml(getExePath() & "urilist.dst")
                 Return dstNew
             Else

@@ -21,8 +21,8 @@ Public Class frmBlocked
         Try
             frmAddEditWhiteList.ShowDialog()
             ' Cancel leaves strEmail as Nothing, which compares equal to "", so nothing is
-            ' saved. FindString matches the start of an entry, ignoring case.
-            If frmAddEditWhiteList.strEmail <> "" And Me.lstBlackList.FindString(frmAddEditWhiteList.strEmail) = -1 Then
+            ' saved. FindStringExact matches a whole entry, ignoring case.
+            If frmAddEditWhiteList.strEmail <> "" And Me.lstBlackList.FindStringExact(frmAddEditWhiteList.strEmail) = -1 Then
                 Dim strBlackList As String = getRegSetting("BlackList")
                 ' The first entry gets no leading "^", so Split on load yields no empty item.
                 If strBlackList = "" Then
@@ -34,6 +34,7 @@ Public Class frmBlocked
                 Me.lstBlackList.Items.Add(frmAddEditWhiteList.strEmail)
                 Me.lstBlackList.Refresh()
             End If
+            frmAddEditWhiteList.Dispose()
         Catch ex As Exception
             DebugWriter("Error frmBlocked_cmdAddBlackList", ex.ToString())
         End Try
@@ -52,8 +53,9 @@ Public Class frmBlocked
                 strWhiteListItem = lstBlackList.SelectedItem()
                 frmAddEditWhiteList.strEmail = strWhiteListItem
                 frmAddEditWhiteList.ShowDialog()
-                ' Cancel leaves strEmail equal to the old item, so nothing is saved.
-                If frmAddEditWhiteList.strEmail <> strWhiteListItem And lstBlackList.FindString(frmAddEditWhiteList.strEmail) = -1 Then
+                ' Cancel leaves strEmail equal to the old item, so nothing is saved; nor is an empty
+                ' address.
+                If frmAddEditWhiteList.strEmail <> strWhiteListItem And frmAddEditWhiteList.strEmail <> "" And lstBlackList.FindStringExact(frmAddEditWhiteList.strEmail) = -1 Then
                     ' Wrapped in "^" so only the whole entry matches, not a part of another one.
                     strBlackList = Replace("^" & strBlackList & "^", "^" & strWhiteListItem & "^", "^" & frmAddEditWhiteList.strEmail & "^", , 1)
                     strBlackList = Mid(strBlackList, 2, Len(strBlackList) - 2)
@@ -62,6 +64,7 @@ Public Class frmBlocked
                     Me.lstBlackList.Items(Me.lstBlackList.SelectedIndex) = frmAddEditWhiteList.strEmail
                     Me.lstBlackList.Refresh()
                 End If
+                frmAddEditWhiteList.Dispose()
             End If
 
         Catch ex As Exception

@@ -121,7 +121,7 @@ Public Class frmConfig
 
             frm.ShowDialog()
 
-            If frm.strEmail <> "" And lstSecondary.FindString(frm.strEmail) = -1 Then
+            If frm.strEmail <> "" And lstSecondary.FindStringExact(frm.strEmail) = -1 Then
                 ' Add, remove and load must all use this exact key spelling.
                 strNew = getRegSetting("SeconaryEmailList")
 
@@ -135,6 +135,7 @@ Public Class frmConfig
                 lstSecondary.Items.Add(frm.strEmail)
                 lstSecondary.Refresh()
             End If
+            frm.Dispose()
 
 
         Catch ex As Exception

@@ -109,7 +109,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub addToList(ByVal frm As Form, ByVal lst As ListBox, ByVal strSetting As String, ByVal strEmail As String)
         showPanel(frm)
-        If strEmail <> "" And lst.FindString(strEmail) = -1 Then
+        If strEmail <> "" And lst.FindStringExact(strEmail) = -1 Then
             If getRegSetting(strSetting) = "" Then
                 saveRegSetting(strSetting, strEmail)
             Else

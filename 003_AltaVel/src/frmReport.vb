@@ -9,8 +9,8 @@ Public Class frmReport
     Private dvReportHistory As New DataView
 
     ''' <summary>
-    ''' Sorts list rows ascending by the text of one column. Clicking the same column again does not
-    ''' reverse the order.
+    ''' Sorts list rows ascending by one column: as dates where both are dates, else as text.
+    ''' Clicking the same column again does not reverse the order.
     ''' </summary>
     Public Class ListViewItemComparer
         Implements System.Collections.IComparer
@@ -31,8 +31,10 @@ Public Class frmReport
         ' for objects x and y.
 
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-            ' Every column, including the report date, is compared as text, not as a date or
-            ' number.
+            ' The report date column is compared as dates; the other columns as text.
+            If IsDate(DirectCast(x, ListViewItem).SubItems(col).Text) And IsDate(DirectCast(y, ListViewItem).SubItems(col).Text) Then
+                Return Date.Compare(CDate(DirectCast(x, ListViewItem).SubItems(col).Text), CDate(DirectCast(y, ListViewItem).SubItems(col).Text))
+            End If
             Return [String].Compare(DirectCast(x, ListViewItem).SubItems(col).Text, DirectCast(y, ListViewItem).SubItems(col).Text)
         End Function
     End Class
@@ -170,9 +172,9 @@ Public Class frmReport
                     ' catch.
                     If CStr(strDomain.Chars(0)) = "." Then strDomain = Mid(strDomain, 2)
 
-                    ' This is a substring test, not an exact match. Once "shop.example.com" is
-                    ' listed, a later "example.com" is skipped.
-                    If InStr(strAllDomain, strDomain) = 0 Then
+                    ' A domain is skipped only when the same domain is already listed, so a later
+                    ' "example.com" is kept after "shop.example.com".
+                    If InStr(", " & strAllDomain & ", ", ", " & strDomain & ", ") = 0 Then
                         If strAllDomain = "" Then
                             strAllDomain = strDomain
                         Else

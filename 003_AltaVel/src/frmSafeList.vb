@@ -16,9 +16,9 @@ Public Class frmSafeList
         Dim strToWhiteList As String
         Try
             frmAddEditWL.ShowDialog()
-            ' Runs only when the dialog returned an address and no list item already starts with
-            ' it. FindString returns -1 when nothing matches.
-            If frmAddEditWL.strEmail <> "" And lstWhiteList.FindString(frmAddEditWL.strEmail) = -1 Then
+            ' Runs only when the dialog returned an address and no list item already is it, ignoring
+            ' case. FindStringExact returns -1 when nothing matches.
+            If frmAddEditWL.strEmail <> "" And lstWhiteList.FindStringExact(frmAddEditWL.strEmail) = -1 Then
                 ' save white list to the registry
                 strWhiteList = getRegSetting("WhiteList")
                 If strWhiteList = "" Then
@@ -33,6 +33,7 @@ Public Class frmSafeList
                 lstWhiteList.Items.Add(frmAddEditWL.strEmail)
                 lstWhiteList.Refresh()
             End If
+            frmAddEditWL.Dispose()
         Catch myException As Exception
             DebugWriter("Error frmSafeList_cmdAdd", myException.ToString)
         End Try
@@ -52,9 +53,9 @@ Public Class frmSafeList
                 strEmailItem = lstWhiteList.SelectedItem
                 frmAddEditWL.strEmail = strEmailItem
                 frmAddEditWL.ShowDialog()
-                ' Rewrites only when the address was changed and the new one is not already
+                ' Rewrites only when the address was changed, is not empty and is not already
                 ' listed.
-                If frmAddEditWL.strEmail <> strEmailItem And lstWhiteList.FindString(frmAddEditWL.strEmail) = -1 Then
+                If frmAddEditWL.strEmail <> strEmailItem And frmAddEditWL.strEmail <> "" And lstWhiteList.FindStringExact(frmAddEditWL.strEmail) = -1 Then
                     ' Wrapped in "^" so only the whole entry matches, not a part of another one.
                     strWhiteList = Replace("^" & strWhiteList & "^", "^" & strEmailItem & "^", "^" & frmAddEditWL.strEmail & "^", , 1)
                     strWhiteList = Mid(strWhiteList, 2, Len(strWhiteList) - 2)
@@ -65,6 +66,7 @@ Public Class frmSafeList
                     lstWhiteList.Refresh()
 
                 End If
+                frmAddEditWL.Dispose()
             End If
         Catch myException As Exception
             DebugWriter("Error frmSafeList_cmdEdit", myException.ToString)

@@ -75,7 +75,7 @@ Public Class BackgroundJobTests
             Dim frm As AltaVel.frmMain = StartMain()
             Try
                 Assert.True(WaitFor(Function() CInt(Support.Stored("EmailsProcessed")) = 3 AndAlso objSink.Recipients.Count = 1))
-                Assert.Equal({"GET /unsub.html", "GET /unsub?email=me@home.example", "GET /optout.html", "POST /optout &addr=me@home.example"}, objPages.Requests)
+                Assert.Equal({"GET /unsub.html", "GET /unsub?email=me%40home.example", "GET /optout.html", "POST /optout &addr=me%40home.example"}, objPages.Requests)
                 Assert.Equal({"remove@watches.example"}, objSink.Recipients)
                 Assert.Equal({2, 3}, {CInt(Support.Stored("URLSVisited")), CInt(Support.Stored("OptOutsPosted"))})
                 Assert.Equal("Emails processed: 3    Sites visited: 2    Opt-outs posted: 3", Find(Of Label)(frm, "lblStatus").Text)
@@ -199,7 +199,7 @@ Public Class BackgroundJobTests
             objPages.Pages("/list/page.html") = "<html>To remove your address: <form action=out method=get ><input type=text name=email ><input type=submit></form></html>"
             Dim ep As New AltaVel.EmailProcessor(Nothing) With {.strOptOutEmail = "me@home.example"}
             ep.parseTextData("Stop at " & objPages.Url & "go today")
-            Assert.Equal({"GET /go", "GET /list/page.html", "GET /list/out?email=me@home.example"}, objPages.Requests)
+            Assert.Equal({"GET /go", "GET /list/page.html", "GET /list/out?email=me%40home.example"}, objPages.Requests)
         End Using
     End Sub
 
