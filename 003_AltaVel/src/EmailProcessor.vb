@@ -422,7 +422,7 @@ Public Class EmailProcessor
                 strRequestHost = strRequestHost & ":" & objPageUri.Port
             End If
 
-            If InStr(LCase(strAction), "http:") <> Nothing Then
+            If InStr(LCase(strAction), "http:") <> Nothing Or InStr(LCase(strAction), "https:") <> Nothing Then
                 strPostURL = strAction
             ElseIf Left(strAction, 1) = "/" Then
                 intPortLoc = InStr(strRequestHost, "/")
