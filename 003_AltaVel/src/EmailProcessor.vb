@@ -64,7 +64,8 @@ Public Class EmailProcessor
                     intCountProcessed = intCountProcessed + 1
                     Call saveRegSetting("EmailsProcessed", intCountProcessed)
                     Application.DoEvents()
-                Catch
+                Catch ex As Exception
+                    DebugWriter("Error EmailProcessor_ProcessEmail", ex.ToString)
                 End Try
             Next
         Catch ex As Exception
@@ -112,6 +113,9 @@ Public Class EmailProcessor
 
         Catch ex As Exception
             DebugWriter("Error EmailProcessor_CheckURL", ex.ToString)
+            If Not objHTTPReply Is Nothing Then
+                objHTTPReply.Close()
+            End If
             If Not objHTTPRequest Is Nothing Then
                 aryBadURL.Add(objHTTPRequest.RequestUri.Host)
             End If
@@ -204,6 +208,9 @@ Public Class EmailProcessor
                 intEnd = InStr(strForm, "</form>")
                 If intEnd = 0 Then
                     intEnd = InStr(strForm, "</html>")
+                End If
+                If intEnd = 0 Then
+                    intEnd = Len(strForm)
                 End If
                 strForm = LCase(Mid(strForm, 1, intEnd))
                 aryForm = strForm.Split("<")
@@ -304,7 +311,7 @@ Public Class EmailProcessor
 
                 ElseIf intCount = 0 Then
                     For intPos = 0 To aryHidden.Count - 1
-                        If InStr(aryHidden(intPos), strOptOutEmail) > 0 Then
+                        If InStr(aryHidden(intPos), LCase(strOptOutEmail)) > 0 Then
                             bolFound = True
                         End If
                     Next
@@ -319,7 +326,7 @@ Public Class EmailProcessor
                     End If
                 End If
             Else
-                If InStr(strData, strOptOutEmail) <> Nothing Then
+                If InStr(strData, LCase(strOptOutEmail)) <> Nothing Then
                     Call recordOptOut(2, strRealURL)
                 End If
             End If
@@ -358,7 +365,7 @@ Public Class EmailProcessor
                     intSpace = intQuote
                 End If
                 intCR = InStr(strSN, Chr(10))
-                If intCR > intSpace And Not intSpace = 0 Then
+                If (intCR > intSpace Or intCR = 0) And Not intSpace = 0 Then
                     intScreenEnd = intSpace
                 Else
                     intScreenEnd = intCR
@@ -403,16 +410,19 @@ Public Class EmailProcessor
         Dim intPortLoc As Integer
         Dim strRequestHost As String
         Dim strPostURL As String
+        Dim objHTTPReply As HttpWebResponse
 
         Try
 
-            strRequestHost = objRequest.RequestUri.Host
+            ' Address is the URI the page came from, after any redirect.
+            Dim objPageUri As Uri = CType(objRequest, HttpWebRequest).Address
+            strRequestHost = objPageUri.Host
 
-            If objRequest.RequestUri.Port <> 80 Then
-                strRequestHost = strRequestHost & ":" & objRequest.RequestUri.Port
+            If objPageUri.Port <> 80 Then
+                strRequestHost = strRequestHost & ":" & objPageUri.Port
             End If
 
-            If InStr(LCase(strAction), "http:") <> Nothing Then
+            If InStr(LCase(strAction), "http:") <> Nothing Or InStr(LCase(strAction), "https:") <> Nothing Then
                 strPostURL = strAction
             ElseIf Left(strAction, 1) = "/" Then
                 intPortLoc = InStr(strRequestHost, "/")
@@ -425,16 +435,17 @@ Public Class EmailProcessor
 
             Else
                 Dim strPost As String
-                strPost = Mid(objRequest.RequestUri.LocalPath, 1, InStrRev(objRequest.RequestUri.LocalPath, "/"))
+                strPost = Mid(objPageUri.LocalPath, 1, InStrRev(objPageUri.LocalPath, "/"))
                 strPostURL = "http://" & strRequestHost & strPost & strAction
             End If
 
             If strInput <> "" Then
-                strPostData = strInput & "=" & strOptOutEmail
+                strPostData = strInput & "=" & HttpUtility.UrlEncode(strOptOutEmail)
             End If
 
             For intLoop = 0 To aryHiddenList.Count - 1
-                strPostData = strPostData & "&" & aryHiddenList(intLoop)
+                Dim aryHiddenField() As String = Split(aryHiddenList(intLoop), "=", 2)
+                strPostData = strPostData & "&" & aryHiddenField(0) & "=" & HttpUtility.UrlEncode(aryHiddenField(1))
             Next
 
             Dim bPostData() As Byte = objASCII.GetBytes(strPostData)
@@ -454,7 +465,7 @@ Public Class EmailProcessor
                     objHTTPStream.Close()
             End Select
 
-            Dim objHTTPReply As HttpWebResponse = CType(objHTTPRequest.GetResponse(), HttpWebResponse)
+            objHTTPReply = CType(objHTTPRequest.GetResponse(), HttpWebResponse)
             Dim objHTTPStream1 As Stream = objHTTPReply.GetResponseStream()
             Dim objHTTPRead As StreamReader = New StreamReader(objHTTPStream1)
             Dim strReadData As String = objHTTPRead.ReadToEnd
@@ -469,6 +480,9 @@ Public Class EmailProcessor
             Application.DoEvents()
         Catch ex As Exception
             DebugWriter("Error EmailProcessor_PostOptOut", ex.ToString)
+            If Not objHTTPReply Is Nothing Then
+                objHTTPReply.Close()
+            End If
 
         End Try
 
@@ -613,10 +627,10 @@ Public Class EmailProcessor
         Try
 
             Dim strAddr As String = New String(vbNullChar, 512 + 1)
-            InternetGetConnectedStateEx(dwFlags, strAddr, 512, 0)
+            Dim bolResult As Boolean = InternetGetConnectedStateEx(dwFlags, strAddr, 512, 0)
 
             retVal = InStr(strAddr, vbNullChar)
-            If retVal > 0 Then
+            If bolResult Then
                 isConnected = True
             Else
                 isConnected = False

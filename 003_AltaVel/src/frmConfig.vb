@@ -121,7 +121,7 @@ Public Class frmConfig
 
             frm.ShowDialog()
 
-            If frm.strEmail <> "" And lstSecondary.FindString(frm.strEmail) = -1 Then
+            If frm.strEmail <> "" And lstSecondary.FindStringExact(frm.strEmail) = -1 Then
                 ' Add, remove and load must all use this exact key spelling.
                 strNew = getRegSetting("SeconaryEmailList")
 
@@ -135,6 +135,7 @@ Public Class frmConfig
                 lstSecondary.Items.Add(frm.strEmail)
                 lstSecondary.Refresh()
             End If
+            frm.Dispose()
 
 
         Catch ex As Exception
@@ -158,8 +159,9 @@ Public Class frmConfig
             ' outright.
             If InStr(strOld, "^") Then
 
-                strOld = Replace(strOld, lstSecondary.SelectedItem & "^", "")
-                strOld = Replace(strOld, "^" & lstSecondary.SelectedItem, "")
+                ' Wrapped in "^" so only the whole entry matches, not the end of another one.
+                strOld = Replace("^" & strOld & "^", "^" & lstSecondary.SelectedItem & "^", "^", , 1)
+                strOld = Mid(strOld, 2, Len(strOld) - 2)
 
                 saveRegSetting("SeconaryEmailList", strOld)
             Else

@@ -16,9 +16,9 @@ Public Class frmSafeList
         Dim strToWhiteList As String
         Try
             frmAddEditWL.ShowDialog()
-            ' Runs only when the dialog returned an address and no list item already starts with
-            ' it. FindString returns -1 when nothing matches.
-            If frmAddEditWL.strEmail <> "" And lstWhiteList.FindString(frmAddEditWL.strEmail) = -1 Then
+            ' Runs only when the dialog returned an address and no list item already is it, ignoring
+            ' case. FindStringExact returns -1 when nothing matches.
+            If frmAddEditWL.strEmail <> "" And lstWhiteList.FindStringExact(frmAddEditWL.strEmail) = -1 Then
                 ' save white list to the registry
                 strWhiteList = getRegSetting("WhiteList")
                 If strWhiteList = "" Then
@@ -33,6 +33,7 @@ Public Class frmSafeList
                 lstWhiteList.Items.Add(frmAddEditWL.strEmail)
                 lstWhiteList.Refresh()
             End If
+            frmAddEditWL.Dispose()
         Catch myException As Exception
             DebugWriter("Error frmSafeList_cmdAdd", myException.ToString)
         End Try
@@ -52,10 +53,12 @@ Public Class frmSafeList
                 strEmailItem = lstWhiteList.SelectedItem
                 frmAddEditWL.strEmail = strEmailItem
                 frmAddEditWL.ShowDialog()
-                ' Rewrites only when the address was changed and the new one is not already
+                ' Rewrites only when the address was changed, is not empty and is not already
                 ' listed.
-                If frmAddEditWL.strEmail <> strEmailItem And lstWhiteList.FindString(frmAddEditWL.strEmail) = -1 Then
-                    strWhiteList = Replace(strWhiteList, strEmailItem, frmAddEditWL.strEmail)
+                If frmAddEditWL.strEmail <> strEmailItem And frmAddEditWL.strEmail <> "" And lstWhiteList.FindStringExact(frmAddEditWL.strEmail) = -1 Then
+                    ' Wrapped in "^" so only the whole entry matches, not a part of another one.
+                    strWhiteList = Replace("^" & strWhiteList & "^", "^" & strEmailItem & "^", "^" & frmAddEditWL.strEmail & "^", , 1)
+                    strWhiteList = Mid(strWhiteList, 2, Len(strWhiteList) - 2)
                     saveRegSetting("WhiteList", strWhiteList)
 
                     ' Update ListBox
@@ -63,6 +66,7 @@ Public Class frmSafeList
                     lstWhiteList.Refresh()
 
                 End If
+                frmAddEditWL.Dispose()
             End If
         Catch myException As Exception
             DebugWriter("Error frmSafeList_cmdEdit", myException.ToString)
@@ -81,11 +85,10 @@ Public Class frmSafeList
                 ' InStr gives the position of "^", and any nonzero position counts as true.
                 ' Without "^" only one address is stored, so the setting is simply cleared.
                 If InStr(strWhiteList, "^") Then
-                    ' The first Replace drops an entry with the separator after it. The second
-                    ' covers the last entry, which has the separator before it. From "a^b^c",
-                    ' removing "b" leaves "a^c" and removing "c" leaves "a^b".
-                    strWhiteList = Replace(strWhiteList, lstWhiteList.SelectedItem & "^", "")
-                    strWhiteList = Replace(strWhiteList, "^" & lstWhiteList.SelectedItem, "")
+                    ' Wrapped in "^" so only the whole entry matches wherever it sits. From
+                    ' "a^b^c", removing "b" leaves "a^c" and removing "c" leaves "a^b".
+                    strWhiteList = Replace("^" & strWhiteList & "^", "^" & lstWhiteList.SelectedItem & "^", "^", , 1)
+                    strWhiteList = Mid(strWhiteList, 2, Len(strWhiteList) - 2)
                     saveRegSetting("WhiteList", strWhiteList)
                 Else
                     saveRegSetting("WhiteList", "")
