@@ -345,7 +345,8 @@ Public Class Cleanser
                 If Marshal.IsComObject(mobjDefaultFolder) Then Marshal.ReleaseComObject(mobjDefaultFolder)
             Else
                 ' Entries are separated by "~" and fields within an entry by "^". Field 1 is the
-                ' folder ID.
+                ' folder ID. cleanseData clears objSpamFolder, so it is set again for each folder.
+                Dim objSpam = objSpamFolder
                 strItemFolder = strFolders.Split("~")
                 For lngCnt = 0 To strItemFolder.Length - 1
                     'Maintype ^ subtypeletter ^ subtype
@@ -356,6 +357,7 @@ Public Class Cleanser
                         ' If the ID lookup fails, that entry scans the default folder instead.
                         mobjDefaultFolder = objNamespace.GetDefaultFolder(6)
                     End Try
+                    objSpamFolder = objSpam
                     cleanseData()
                     If Marshal.IsComObject(mobjDefaultFolder) Then Marshal.ReleaseComObject(mobjDefaultFolder)
 
@@ -435,7 +437,7 @@ Public Class Cleanser
 
             If strBlackList = "" Then
                 bolSpam = False
-            ElseIf InStr(LCase(strBlackList), LCase(strEmailAddress)) Then
+            ElseIf strEmailAddress <> "" And InStr(LCase(strBlackList), LCase(strEmailAddress)) Then
                 bolSpam = True
             Else
                 ' If the sender is not listed, each "^"-separated entry is searched for in the
@@ -496,7 +498,7 @@ Public Class Cleanser
             iRuleCount = mobjdstViolators.Tables(0).Rows.Count - 1
             If oItem.MessageClass = "IPM.Note" Then
                 bolSpamFound = False
-                strBody = GetBody(oItem)
+                strBody = LCase(GetBody(oItem))
                 strFromAddress = GetFromAddress(oItem)
 
                 If Not isEmailAddressOnWhitelist(strFromAddress) = True Then

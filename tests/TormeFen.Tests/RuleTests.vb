@@ -35,7 +35,7 @@ Public Class RuleTests
     <Fact>
     Public Sub CleanserFlagsByEachCheckAndAWhitelistedSenderSkipsThemAll()
         Assert.False(Spam("ok@x.example", "hello"))
-        Assert.True(Spam("ok@x.example", "see http://bad-link.example/"))
+        Assert.True(Spam("ok@x.example", "see http://BAD-LINK.example/"))
         Assert.True(Spam("ok@x.example", "hello", "From: ok@x.example" & vbCrLf & "To: me@home.example"))
         s.SetSetting("BlackList", "blocked@x.example^evil.example")
         Assert.True(Spam("blocked@x.example", "hello"))
@@ -80,10 +80,27 @@ Public Class RuleTests
         ' An empty sender, a substring of any list, is never on it.
         Assert.False(New TormeFen.Cleanser(Nothing).isEmailAddressOnWhitelist(""))
 
-        For Each d As String In {"spam.example", "a<b.example", "x=y.example", " abc ", "more.example", "spam.example"}
+        For Each d As String In {"spam.example", "a<b.example", "x=y.example", " abc ", "more.example", "spam.example", "pam.example"}
             Run("addToBlacklist", d)
         Next
-        Assert.Equal("spam.example^more.example", s.Setting("BlackList"))
+        Assert.Equal("spam.example^more.example^pam.example", s.Setting("BlackList"))
+        ' An empty sender is on no blacklist either.
+        Assert.False(New TormeFen.Cleanser(Nothing).isEmailAddressOnBlacklist("", "hello"))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateMovesTheJunkOfEveryAutoFolder()
+        s.SetSetting("AutoFolders", "Junk^" & s.Folder("Junk").EntryID & "~Other^" & s.Folder("Other").EntryID)
+        s.Mail("Junk", "a@x.example", "see http://bad-link.example/")
+        s.Mail("Other", "b@x.example", "see http://bad-link.example/")
+        Dim c As New TormeFen.Cleanser(Nothing)
+        c.objNamespace = s.App.Session
+        c.objSpamFolder = s.Folder("Spam")
+        c.mobjdstViolators = New DataSet
+        c.mobjdstViolators.Tables.Add().Columns.Add("URI")
+        c.mobjdstViolators.Tables(0).Rows.Add("bad-link.example")
+        c.multiProcess()
+        Assert.Equal(2, s.Files("Spam").Length)
     End Sub
 
     <Fact>
