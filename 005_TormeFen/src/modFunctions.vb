@@ -335,7 +335,7 @@ Module modFunctions
             strURL = Mid(strURL, strURL.LastIndexOf("http://") + 1)
         ElseIf InStr(strURL, "@") <> 0 Then
             'check for username/password:
-            strURL = Mid(strURL, strURL.LastIndexOf("@") + 1)
+            strURL = Mid(strURL, strURL.LastIndexOf("@") + 2)
         End If
         Try
             Dim splitUrl As String() = strURL.Split(".")
@@ -489,7 +489,7 @@ Module modFunctions
                     strList = strList & "^" & strEmailAddress
                 End If
             Else
-                If InStr(strList, strEmailAddress & "^") = 0 And InStr(strList, "^" & strEmailAddress) = 0 Then
+                If InStr("^" & strList & "^", "^" & strEmailAddress & "^") = 0 Then
                     strList = strList & "^" & strEmailAddress
                 End If
             End If
