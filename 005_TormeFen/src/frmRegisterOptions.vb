@@ -11,10 +11,11 @@ Partial Public Class frmRegisterOptions
 
     ''' <summary>
     ''' Must be set by whoever shows this form before OK is clicked. If it is not, each import fails
-    ''' inside its Try and only logs an error.
+    ''' inside its Try, logs an error and the import is reported as failed.
     ''' </summary>
     Public objOutlook As Outlook9.Application
     Private bolCancel As Boolean
+    Private bolFailed As Boolean
 
     ''' <summary>
     ''' Contacts run before sent items. Each import re-reads "WhiteList" from the registry, so the
@@ -30,7 +31,7 @@ Partial Public Class frmRegisterOptions
                 Call addContactsToWhitelist(False)
             End If
         End If
-        If chkImportSent.Checked = True Then
+        If chkImportSent.Checked = True And bolCancel = False Then
             If chkSendEmail.Checked = True Then
                 Call addSentToWhitelist(True)
             Else
@@ -41,6 +42,8 @@ Partial Public Class frmRegisterOptions
         If chkImportSent.Checked = True Or chkImportContacts.Checked = True Then
             If bolCancel = True Then
                 MsgBox("Import Cancelled")
+            ElseIf bolFailed = True Then
+                MsgBox("Import Failed")
             Else
                 MsgBox("Import Complete")
             End If
@@ -76,8 +79,9 @@ Partial Public Class frmRegisterOptions
                 strWhitelistContact = objSafeItem.Email1Address
                 bolNeedToAdd = False
                 ' On an empty list, the first address replaces the empty string, so the stored
-                ' value never starts with "^".
-                If strWhitelist = "" Then
+                ' value never starts with "^". A contact without an address adds nothing.
+                If strWhitelistContact = "" Then
+                ElseIf strWhitelist = "" Then
                     strWhitelist = strWhitelistContact
                     bolNeedToAdd = True
                 ElseIf InStr(strWhitelist, "^") = 0 Then
@@ -87,10 +91,8 @@ Partial Public Class frmRegisterOptions
                     End If
 
                 Else
-                    ' An address counts as already present if it appears followed by "^" or
-                    ' preceded by "^".
-                    If InStr(strWhitelist, strWhitelistContact & "^") = 0 And _
-                        InStr(strWhitelist, "^" & strWhitelistContact) = 0 Then
+                    ' An address counts as already present if it is a whole entry between "^".
+                    If InStr("^" & strWhitelist & "^", "^" & strWhitelistContact & "^") = 0 Then
                         strWhitelist = strWhitelist & "^" & strWhitelistContact
                         bolNeedToAdd = True
                     End If
@@ -107,14 +109,14 @@ Partial Public Class frmRegisterOptions
                     objSafeMail.Recipients.ResolveAll()
                     objSafeMail.Subject = getRegSetting("EmailAddress") & " has added you to their SellaRa Safelist"
                     objSafeMail.body = getRegSetting("EmailAddress") & " has added you to their SellaRa SafeList, a list of verified safe contacts.  This will ensure that any emails you send to their email address will be certified spam free and safely delivered. " & _
-                        Chr(10) & Chr(13) & Chr(10) & Chr(13) & _
-                        "If you would like to eliminate spam and junk email from your inbox, you can download and try SellaRa Free for 30 days. Visit http://www.antispam.example." & Chr(10) & Chr(13) & _
-                        "With one button, you will:" & Chr(10) & Chr(13) & _
-                        Chr(9) & "*Delete the spam instantly" & Chr(10) & Chr(13) & _
-                        Chr(9) & "*Block any sender you don’t want messages from" & Chr(10) & Chr(13) & _
-                        Chr(9) & "*Filter and prevent spam from reaching your inbox " & Chr(10) & Chr(13) & _
-                        Chr(9) & "*Unsubscribe from the spammers future mailings" & Chr(10) & Chr(13) & _
-                        "SellaRa is a free download and can be installed and configured within minutes.  With complete control of your email, it's hard to imagine why anyone would settle for a simple spam filter or delete key." & Chr(10) & Chr(13) & _
+                        Chr(13) & Chr(10) & Chr(13) & Chr(10) & _
+                        "If you would like to eliminate spam and junk email from your inbox, you can download and try SellaRa Free for 30 days. Visit http://www.antispam.example." & Chr(13) & Chr(10) & _
+                        "With one button, you will:" & Chr(13) & Chr(10) & _
+                        Chr(9) & "*Delete the spam instantly" & Chr(13) & Chr(10) & _
+                        Chr(9) & "*Block any sender you don’t want messages from" & Chr(13) & Chr(10) & _
+                        Chr(9) & "*Filter and prevent spam from reaching your inbox " & Chr(13) & Chr(10) & _
+                        Chr(9) & "*Unsubscribe from the spammers future mailings" & Chr(13) & Chr(10) & _
+                        "SellaRa is a free download and can be installed and configured within minutes.  With complete control of your email, it's hard to imagine why anyone would settle for a simple spam filter or delete key." & Chr(13) & Chr(10) & _
                         "Take back control of your inbox and join SellaRa's fight against spam today! http://www.antispam.example"
                     objSafeMail.Send()
 
@@ -143,12 +145,13 @@ Partial Public Class frmRegisterOptions
             Call DebugWriter("Error frmRegisterOptions_addToWhitelist", ex.ToString)
             ' An error also skips the save. The bar is filled so the dialog does not look stalled.
             prgImport.Value = prgImport.Maximum
+            bolFailed = True
         End Try
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
-        ' Read by both import loops after each item, and by cmdNext_Click to choose its closing
-        ' message.
+        ' Read by both import loops after each item, and by cmdNext_Click to skip the sent items
+        ' and to choose its closing message.
         bolCancel = True
         Me.Close()
     End Sub
@@ -177,12 +180,13 @@ Partial Public Class frmRegisterOptions
             prgImport.Visible = True
             lblStatus.Text = "Importing Email Addresses from Sent Items"
 
-            ' Each item is fetched again from the folder by its 1-based index.
+            ' Each item is fetched again from the folder by its 1-based index, and so is each
+            ' recipient.
             For i = 1 To intSentCount
                 objSafeMail = CreateObject("Redemption.SafeMailItem")
                 objSafeMail.Item = objNameSpace.GetDefaultFolder(5).Items(i)
                 lngUBound = objSafeMail.Recipients.Count
-                For k = 0 To lngUBound - 1
+                For k = 1 To lngUBound
                     lngRead = 1077805086
                     bolNeedToAdd = False
                     ' If this field gives Nothing, a second field is read for the same recipient.
@@ -191,7 +195,8 @@ Partial Public Class frmRegisterOptions
                         lngRead = 805503006
                         strWhitelistContact = CStr(objSafeMail.Recipients(k).Fields(lngRead))
                     End If
-                    If strWhiteList = "" Then
+                    If strWhitelistContact = "" Then
+                    ElseIf strWhiteList = "" Then
                         strWhiteList = strWhitelistContact
                         bolNeedToAdd = True
                     ElseIf InStr(strWhiteList, "^") = 0 Then
@@ -201,8 +206,7 @@ Partial Public Class frmRegisterOptions
                         End If
 
                     Else
-                        If InStr(strWhiteList, strWhitelistContact & "^") = 0 And _
-                            InStr(strWhiteList, "^" & strWhitelistContact) = 0 Then
+                        If InStr("^" & strWhiteList & "^", "^" & strWhitelistContact & "^") = 0 Then
                             strWhiteList = strWhiteList & "^" & strWhitelistContact
                             bolNeedToAdd = True
                         End If
@@ -219,14 +223,14 @@ Partial Public Class frmRegisterOptions
                         objNewSafeMail.Recipients.ResolveAll()
                         objNewSafeMail.Subject = getRegSetting("EmailAddress") & " has added you to their SellaRa Safelist"
                         objNewSafeMail.body = getRegSetting("EmailAddress") & " has added you to their SellaRa SafeList, a list of verified safe contacts.  This will ensure that any emails you send to their email address will be certified spam free and safely delivered. " & _
-                            Chr(10) & Chr(13) & Chr(10) & Chr(13) & _
-                            "If you would like to eliminate spam and junk email from your inbox, you can download and try SellaRa Free for 30 days. Visit http://www.antispam.example." & Chr(10) & Chr(13) & _
-                            "With one button, you will:" & Chr(10) & Chr(13) & _
-                            Chr(9) & "*Delete the spam instantly" & Chr(10) & Chr(13) & _
-                            Chr(9) & "*Block any sender you don’t want messages from" & Chr(10) & Chr(13) & _
-                            Chr(9) & "*Filter and prevent spam from reaching your inbox " & Chr(10) & Chr(13) & _
-                            Chr(9) & "*Unsubscribe from the spammers future mailings" & Chr(10) & Chr(13) & _
-                            "SellaRa is a free download and can be installed and configured within minutes.  With complete control of your email, it's hard to imagine why anyone would settle for a simple spam filter or delete key." & Chr(10) & Chr(13) & _
+                            Chr(13) & Chr(10) & Chr(13) & Chr(10) & _
+                            "If you would like to eliminate spam and junk email from your inbox, you can download and try SellaRa Free for 30 days. Visit http://www.antispam.example." & Chr(13) & Chr(10) & _
+                            "With one button, you will:" & Chr(13) & Chr(10) & _
+                            Chr(9) & "*Delete the spam instantly" & Chr(13) & Chr(10) & _
+                            Chr(9) & "*Block any sender you don’t want messages from" & Chr(13) & Chr(10) & _
+                            Chr(9) & "*Filter and prevent spam from reaching your inbox " & Chr(13) & Chr(10) & _
+                            Chr(9) & "*Unsubscribe from the spammers future mailings" & Chr(13) & Chr(10) & _
+                            "SellaRa is a free download and can be installed and configured within minutes.  With complete control of your email, it's hard to imagine why anyone would settle for a simple spam filter or delete key." & Chr(13) & Chr(10) & _
                             "Take back control of your inbox and join SellaRa's fight against spam today! http://www.antispam.example"
                         objNewSafeMail.Send()
 
@@ -257,6 +261,7 @@ Partial Public Class frmRegisterOptions
         Catch ex As Exception
             Call DebugWriter("Error frmRegisterOptions_addToWhitelist", ex.ToString & strError)
             prgImport.Value = prgImport.Maximum
+            bolFailed = True
         End Try
     End Sub
 

@@ -85,7 +85,7 @@ Public Class SafeMailItem
     End Sub
 End Class
 
-''' <summary>The recipients of a mail item, indexed from 0 as the add-in walks them.</summary>
+''' <summary>The recipients of a mail item, indexed from 1 as Outlook's are.</summary>
 Public Class SafeRecipients
     Implements IEnumerable
 
@@ -103,7 +103,7 @@ Public Class SafeRecipients
 
     Default Public ReadOnly Property Item(ByVal Index As Object) As SafeRecipient
         Get
-            Return New SafeRecipient(m_recipients.Item(CInt(Index) + 1))
+            Return New SafeRecipient(m_recipients.Item(Index))
         End Get
     End Property
 

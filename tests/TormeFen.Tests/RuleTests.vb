@@ -104,6 +104,15 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub SentImportSafelistsEveryRecipient()
+        s.Mail("Sent Items", Nothing, "hi", "From: me@home.example" & vbCrLf & "To: pal@x.example, bud@x.example")
+        Dim f As New TormeFen.frmRegisterOptions
+        f.objOutlook = s.App
+        f.addSentToWhitelist(False)
+        Assert.Equal("pal@x.example^bud@x.example", s.Setting("WhiteList"))
+    End Sub
+
+    <Fact>
     Public Sub ParseTextDataBlacklistsTheRegisteredDomainOfEachLink()
         Run("parseTextData", "Visit http://www.Cheap.example/buy?x=1 or <a href=""http://10.1.2.3/x"">here</a> and http://ab.cd" & vbLf & "http://shop.deals.example")
         Assert.Equal("cheap.example^10.1.2.3^deals.example", s.Setting("BlackList"))
