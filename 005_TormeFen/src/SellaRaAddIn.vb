@@ -181,7 +181,7 @@ Partial Public Class SellaRaAddIn
             For Each objItem In objSelection
                 If objItem.messageClass = "IPM.Note" Then
                     strSenderEmail = GetFromAddress(objItem)
-                    addToWhitelist(strSenderEmail)
+                    If strSenderEmail <> "" Then addToWhitelist(strSenderEmail)
                     If objItem.parent.entryid <> objDefaultFolder.EntryID Then
 
                         objItem.move(objDefaultFolder)
@@ -240,13 +240,13 @@ Partial Public Class SellaRaAddIn
                 strWhiteList = strEmailAddress
             Else
                 ' With no "^" the list holds exactly one address, so an exact compare replaces the
-                ' substring checks.
+                ' whole-entry check.
                 If InStr(strWhiteList, "^") = 0 Then
                     If Not strWhiteList = strEmailAddress Then
                         strWhiteList = strWhiteList + "^" + strEmailAddress
                     End If
                 Else
-                    If InStr(strWhiteList, strEmailAddress + "^") = 0 And InStr(strWhiteList, "^" + strEmailAddress) = 0 Then
+                    If InStr("^" + strWhiteList + "^", "^" + strEmailAddress + "^") = 0 Then
                         strWhiteList = strWhiteList + "^" + strEmailAddress
                     End If
                 End If
@@ -433,6 +433,7 @@ Partial Public Class SellaRaAddIn
             ' Display the alert message box
             objAlert.objAlert.Message = Chr(10) & stateInfo & " Spam Found"
             objAlert.ShowDialog()
+            objAlert.Dispose()
             objAlert = Nothing
         Catch ex As Exception
             objAlert = Nothing

@@ -276,7 +276,7 @@ Public Class clsViolatorUpdator
             frmAlert.objAlert.Message = vbLf & CStr(mintMessagesFound) & " Spam Found"
             ' Blocks the calling thread until the alert is closed.
             frmAlert.ShowDialog()
-
+            frmAlert.Dispose()
             frmAlert = Nothing
 
         Catch ex As Exception

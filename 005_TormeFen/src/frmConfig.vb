@@ -194,6 +194,7 @@ Public Class frmConfig
             Dim frmRegisterOptions As New frmRegisterOptions
             frmRegisterOptions.objOutlook = objOutlook
             frmRegisterOptions.ShowDialog()
+            frmRegisterOptions.Dispose()
         Catch ex As Exception
             DebugWriter("Error frmConfig_cmdRemoveAllBlack", ex.ToString)
         End Try

@@ -74,7 +74,7 @@ Partial Class frmFolders
         Me.lstFolders.Location = New System.Drawing.Point(24, 24)
         Me.lstFolders.MultiSelect = False
         Me.lstFolders.Name = "lstFolders"
-        Me.lstFolders.Scrollable = False
+        Me.lstFolders.Scrollable = True
         Me.lstFolders.Size = New System.Drawing.Size(248, 192)
         Me.lstFolders.TabIndex = 5
         Me.lstFolders.View = System.Windows.Forms.View.Details

@@ -31,9 +31,10 @@ Partial Public Class frmShowAlert
     End Sub
 
     ''' <summary>
-    ''' Closing the alert also closes this minimized host form.
+    ''' Closing the alert also closes this minimized host form, and releases the alert's image.
     ''' </summary>
     Private Sub objAlert_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles objAlert.Closed
+        objAlert.MsgImage.Dispose()
         objAlert = Nothing
         Me.Close()
     End Sub
