@@ -16,14 +16,12 @@ namespace ANSMTPLib
 		// Init
 		private void Init()
 		{
-			UCOMIConnectionPoint cpTmp = null;
 			// Interface ID of the event interface whose connection point this provider uses. The
 			// COM object must expose a connection point for exactly this ID.
 			Guid IID_Events = new Guid(new byte[]{0xCF, 0x81, 0x32, 0xB1, 0x78, 0x87, 0x98, 0x4C, 0xAE, 0x23, 0xAB, 0xBA, 0x46, 0x37, 0xA3, 0x3D});
 			// A container with no such connection point makes this call fail, so the first add for
 			// this provider throws.
-			m_ConnectionPointContainer.FindConnectionPoint(ref IID_Events, out cpTmp);
-			m_ConnectionPoint = (UCOMIConnectionPoint)cpTmp;
+			m_ConnectionPointContainer.FindConnectionPoint(ref IID_Events, out m_ConnectionPoint);
 			// The list and the connection point are created together and set back to null
 			// together, so a null connection point always means a fresh Init is due.
 			m_aEventSinkHelpers = new ArrayList();
@@ -124,12 +122,10 @@ namespace ANSMTPLib
 		// Init
 		private void Init()
 		{
-			UCOMIConnectionPoint cpTmp = null;
 			// Interface ID of this provider's event interface. It is separate from the mass
 			// sender's, so each provider owns a separate connection point on its own container.
 			Guid IID_Events = new Guid(new byte[]{0x0C, 0xC9, 0xF6, 0xA5, 0xE4, 0xAB, 0x57, 0x4C, 0xA4, 0x21, 0x8C, 0x5A, 0x20, 0x2A, 0xA9, 0xF8});
-			m_ConnectionPointContainer.FindConnectionPoint(ref IID_Events, out cpTmp);
-			m_ConnectionPoint = (UCOMIConnectionPoint)cpTmp;
+			m_ConnectionPointContainer.FindConnectionPoint(ref IID_Events, out m_ConnectionPoint);
 			m_aEventSinkHelpers = new ArrayList();
 		}
 		// Advise
