@@ -131,13 +131,13 @@ Public Class clsViolatorUpdator
     Public Sub showSpamAlert()
         Try
             Dim alert As New CDI.AlertPOP.PopupWindow
-            Dim frm3 As New frmShowAlert
-            frm3.objAlert.Message = vbLf & "1 Spam Found"
+            Dim frmAlert As New frmShowAlert
+            frmAlert.objAlert.Message = vbLf & "1 Spam Found"
             ' Modal; blocks the calling thread until the form closes.
-            frm3.ShowDialog()
-            frm3.Dispose()
+            frmAlert.ShowDialog()
+            frmAlert.Dispose()
             alert.Dispose()
-            frm3 = Nothing
+            frmAlert = Nothing
         Catch ex As Exception
             DebugWriter("Error clsViolatorUpdator_ShowSpamAlert", ex.ToString)
         End Try
