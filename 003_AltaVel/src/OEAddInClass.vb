@@ -23,7 +23,7 @@ Public Class OEAddInClass
     Private mpNewMail As NewMail
 
 
-    Public Delegate Function NewMail(ByVal strMailData As IntPtr, ByVal strData As String) As String
+    Public Delegate Function NewMail(ByVal pInstance As IntPtr, ByVal strData As String) As String
 
     Public Sub Enable()
 
@@ -94,12 +94,9 @@ Public Class OEAddInClass
             hInstance = GCHandle.op_Explicit(pInstance)
             objOEVB = hInstance.Target
 
-            Dim strAction As String
-            strAction = intActionID.ToString
-
             ' Only actions 1 and 2 read a message ID from the clipboard. Other known actions send
             ' an empty string, and unknown IDs raise nothing. The function always returns 0.
-            Select Case strAction
+            Select Case intActionID.ToString
 
                 Case "1"
 
@@ -159,18 +156,18 @@ Public Class OEAddInClass
             ' update date differs from today's short date in the current culture.
             If IsNothing(mobjdstViolators) Then
 
-                Dim mobjViolatorUpdator As New clsViolatorUpdator(Nothing)
-                mobjdstViolators = mobjViolatorUpdator.getURIList()
+                Dim objViolatorUpdator As New clsViolatorUpdator(Nothing)
+                mobjdstViolators = objViolatorUpdator.getURIList()
 
             ElseIf mobjdstViolators.Tables.Count = 0 Then
 
-                Dim mobjViolatorUpdator As New clsViolatorUpdator(Nothing)
-                mobjdstViolators = mobjViolatorUpdator.getURIList()
+                Dim objViolatorUpdator As New clsViolatorUpdator(Nothing)
+                mobjdstViolators = objViolatorUpdator.getURIList()
 
             ElseIf getRegSetting("URIUpdateDate") <> Now.ToShortDateString Then
 
-                Dim mobjViolatorUpdator As New clsViolatorUpdator(Nothing)
-                mobjdstViolators = mobjViolatorUpdator.getURIList()
+                Dim objViolatorUpdator As New clsViolatorUpdator(Nothing)
+                mobjdstViolators = objViolatorUpdator.getURIList()
 
             End If
 
