@@ -599,7 +599,7 @@ Public Class EmailProcessor
 
     End Sub
 
-    Public Sub recordOptOut(ByVal intMehodID As Integer, ByVal strOptOutLink As String)
+    Public Sub recordOptOut(ByVal intMethodID As Integer, ByVal strOptOutLink As String)
 
         Try
 
@@ -608,7 +608,7 @@ Public Class EmailProcessor
                 strOptOutLink = Mid(strOptOutLink, 1, intQuestion - 1)
             End If
 
-            Call objOpt.recordOptOut(mintViolationToProcessID, intMehodID, strOptOutLink)
+            Call objOpt.recordOptOut(mintViolationToProcessID, intMethodID, strOptOutLink)
             bolOptOutPosted = True
 
         Catch ex As Exception

@@ -98,8 +98,8 @@ Public Class frmSafeList
                 lstWhiteList.Items.RemoveAt(lstWhiteList.SelectedIndex)
                 lstWhiteList.Refresh()
             End If
-        Catch myExcepiton As Exception
-            DebugWriter("Error frmSafeList_cmdRemove", myExcepiton.ToString)
+        Catch myException As Exception
+            DebugWriter("Error frmSafeList_cmdRemove", myException.ToString)
         End Try
 
 
@@ -121,8 +121,8 @@ Public Class frmSafeList
     Private Sub frmSafeList_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             loadWhiteList()
-        Catch myExcepiton As Exception
-            DebugWriter("Error frmSafeList_Load", myExcepiton.ToString)
+        Catch myException As Exception
+            DebugWriter("Error frmSafeList_Load", myException.ToString)
         End Try
 
     End Sub
