@@ -43,21 +43,21 @@ Public Class frmBlocked
 
     Private Sub cmdEditBlack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEditBlack.Click
         Dim frmAddEditWhiteList As New frmAddEditWhitelist
-        Dim strBlackList As String, strWhiteListItem As String
+        Dim strBlackList As String, strBlackListItem As String
 
         Try
             If Me.lstBlackList.SelectedIndex = -1 Then
                 MsgBox("Please select an item to edit")
             Else
                 strBlackList = getRegSetting("BlackList")
-                strWhiteListItem = lstBlackList.SelectedItem()
-                frmAddEditWhiteList.strEmail = strWhiteListItem
+                strBlackListItem = lstBlackList.SelectedItem()
+                frmAddEditWhiteList.strEmail = strBlackListItem
                 frmAddEditWhiteList.ShowDialog()
                 ' Cancel leaves strEmail equal to the old item, so nothing is saved; nor is an empty
                 ' address.
-                If frmAddEditWhiteList.strEmail <> strWhiteListItem And frmAddEditWhiteList.strEmail <> "" And lstBlackList.FindStringExact(frmAddEditWhiteList.strEmail) = -1 Then
+                If frmAddEditWhiteList.strEmail <> strBlackListItem And frmAddEditWhiteList.strEmail <> "" And lstBlackList.FindStringExact(frmAddEditWhiteList.strEmail) = -1 Then
                     ' Wrapped in "^" so only the whole entry matches, not a part of another one.
-                    strBlackList = Replace("^" & strBlackList & "^", "^" & strWhiteListItem & "^", "^" & frmAddEditWhiteList.strEmail & "^", , 1)
+                    strBlackList = Replace("^" & strBlackList & "^", "^" & strBlackListItem & "^", "^" & frmAddEditWhiteList.strEmail & "^", , 1)
                     strBlackList = Mid(strBlackList, 2, Len(strBlackList) - 2)
                     saveRegSetting("BlackList", strBlackList)
 
@@ -79,10 +79,8 @@ Public Class frmBlocked
                 MsgBox("Please select an item to remove")
             Else
                 Dim strBlackList As String = getRegSetting("BlackList")
-                Dim regChars As Integer
-                regChars = InStr(strBlackList, "^")
                 ' Without a "^" the setting holds only one entry, so it is cleared outright.
-                If regChars <> 0 Then
+                If InStr(strBlackList, "^") <> 0 Then
                     ' Wrapped in "^" so only the whole entry matches wherever it sits. With
                     ' "a^b^c", removing "b" matches "^b^" and gives "a^c"; removing "c" gives "a^b".
                     strBlackList = Replace("^" & strBlackList & "^", "^" & lstBlackList.SelectedItem & "^", "^", , 1)
