@@ -67,13 +67,13 @@ Public Class frmReport
 
     Private Sub cmdBuildReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBuildReport.Click
 
-        Dim olpOptOutNotifier As New OptOutServices.OptOutNotifier
+        Dim objOptOutNotifier As New OptOutServices.OptOutNotifier
         Dim dstReport As New DataSet
         Dim frmX As New frmWorking
         Dim dvrRecord As DataRow
         Dim dvrDomain As DataRow
         Dim dvrEmail As DataRow
-        Dim dvwEmails As DataView
+        Dim dvwDomains As DataView
         Dim itmX As ListViewItem
 
         Dim intCounter As Integer
@@ -94,9 +94,9 @@ Public Class frmReport
             dstReportData.Tables(0).Clear()
             ' The end picker is widened to 23:59 so that reports from the last chosen day fall
             ' inside the range.
-            dstReport = olpOptOutNotifier.getReportHistoryByMemberID(CInt((getRegSetting("MemberID"))), datStart.Value.Date, CDate(datStop.Value.Date & " 23:59"))
+            dstReport = objOptOutNotifier.getReportHistoryByMemberID(CInt((getRegSetting("MemberID"))), datStart.Value.Date, CDate(datStop.Value.Date & " 23:59"))
 
-            dvwEmails = dstReport.Tables(1).DefaultView
+            dvwDomains = dstReport.Tables(1).DefaultView
 
             For Each dvrEmail In dstReport.Tables(0).Rows
 
@@ -147,7 +147,7 @@ Public Class frmReport
 
                 ' Table 1 holds one row per advertiser domain, matched to its report by
                 ' SpamReportID.
-                dvwEmails.RowFilter = "SpamReportID=" & dvrEmail("SpamReportID")
+                dvwDomains.RowFilter = "SpamReportID=" & dvrEmail("SpamReportID")
 
 
                 ' These are reset for each report. Otherwise domains and block status from the
@@ -155,9 +155,9 @@ Public Class frmReport
                 booBlockStatus = False
                 strDomain = ""
                 strAllDomain = ""
-                For intCounter = 0 To dvwEmails.Count - 1
+                For intCounter = 0 To dvwDomains.Count - 1
 
-                    dvrDomain = dvwEmails.Item(intCounter).Row
+                    dvrDomain = dvwDomains.Item(intCounter).Row
                     strDomain = CStr(dvrDomain("domain"))
                     ' Only the last domain row decides the block status. A report with no domain
                     ' rows stays "Local".
