@@ -1,4 +1,4 @@
-' The background jobs frmMain sets going: opt-out processing (EmailProcessor), new mail and the
+' The background work frmMain sets going: opt-out processing (EmailProcessor), new mail and the
 ' toolbar's actions through the Outlook Express hook (OEAddInClass on the ExpressHook stand-in).
 Imports System.IO
 Imports System.Net
@@ -175,7 +175,7 @@ Public Class BackgroundJobTests
         End Try
     End Sub
 
-    ' The forms it fills and posts are the OptOut job's; these are the ones it must leave alone.
+    ' The forms it fills and posts are in the OptOut tests; these are the ones it must leave alone.
     <Theory>
     <InlineData("<form action=/out method=get ><input type=text name=email ><input type=submit></form>", True)>
     <InlineData("<form action=/out method=get ><input type=text name=email ><input type=submit></form> or subscribe to more.", False)>

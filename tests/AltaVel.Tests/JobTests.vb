@@ -1,8 +1,8 @@
-' One test per job of the control panel, through AltaVel's own forms as frmMain shows them.
+' The control panel's start and panels, through AltaVel's own forms as frmMain shows them.
 Public Class JobTests
 
     Private Function StartMain(ByVal strArgument As String) As AltaVel.frmMain
-        ' Opt-out processing (issue 5) would take the member's reports on the service: not here.
+        ' Opt-out processing would take the member's reports on the service: not here.
         Seed("AutoOptOut", "False")
         KeepServiceLocal()
         Dim frm As New AltaVel.frmMain

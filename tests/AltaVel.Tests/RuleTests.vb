@@ -1,4 +1,4 @@
-' The rules the jobs rest on: list edits, report statuses, the URI list merge, cleanseSingleItem.
+' The rules the control panel rests on: list edits, report statuses, the URI list merge, cleanseSingleItem.
 Imports System.IO
 
 Public Class RuleTests
@@ -39,7 +39,7 @@ Public Class RuleTests
         UseService(ServiceUrl())
         Dim objService As New AltaVel.OptOutServices.OptOutNotifier
         ' 1: handed out for opt-out, none recorded; 2: opted out, its only domain on the URI list.
-        ' (Not handed out yet is the Reports job's case.)
+        ' (Not handed out yet is the case of the Reports tests.)
         objService.reportSpamByMemberID("me@home.example", "from:[one@bad.example]" & vbLf & "[MEMBERID:601]" & vbLf & "No links")
         objService.reportSpamByMemberID("me@home.example", "from:[two@bad.example]" & vbLf & "[MEMBERID:601]" & vbLf & "See http://www.cheap-meds-online.example/x")
         Dim dstHanded As DataSet = objService.getOptOutsToProcessByMemberID(601, "me@home.example", 2)
