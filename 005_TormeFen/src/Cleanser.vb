@@ -39,7 +39,7 @@ Public Class Cleanser
         Dim lngI As Integer
         Dim lngSpamCount As Integer
         Dim lngMessageCount As Integer
-        Dim lngError As Integer
+        Dim lngMessagesFound As Integer
         Dim colMessages As New Collection
 
         Try
@@ -154,15 +154,15 @@ Public Class Cleanser
                                 End If
                             Catch
                             End Try
-                            ' lngError is the junk found in this run, shown on the form and passed
+                            ' lngMessagesFound is the junk found in this run, shown on the form and passed
                             ' to the callback. "SpamFound" is the stored total across runs.
-                            lngError = lngError + 1
+                            lngMessagesFound = lngMessagesFound + 1
                             lngSpamCount = getRegSetting("SpamFound")
                             lngSpamCount = lngSpamCount + 1
                             saveRegSetting("SpamFound", lngSpamCount)
 
                             If IsNothing(mfrmStatus) = False Then
-                                mfrmStatus.lblMessagesFound.Text = "Messages found: " & lngError
+                                mfrmStatus.lblMessagesFound.Text = "Messages found: " & lngMessagesFound
                             End If
                         End If
                     End If
@@ -196,7 +196,7 @@ Public Class Cleanser
             If IsNothing(CallBackMethod) = False Then
                 ' The callback receives (items visited, junk found). The first number also counts
                 ' items that were not IPM.Note.
-                CallBackMethod.Invoke(lngCnt, lngError)
+                CallBackMethod.Invoke(lngCnt, lngMessagesFound)
             End If
 
 
@@ -484,7 +484,7 @@ Public Class Cleanser
         Dim iRuleCount As Integer
         Dim lngSpamCount As Integer
         Dim lngCnt As Integer
-        Dim lngError As Integer
+        Dim lngMessagesFound As Integer
 
         Try
             Dim strBody As String
@@ -539,7 +539,7 @@ Public Class Cleanser
                         Catch
 
                         End Try
-                        lngError = lngError + 1
+                        lngMessagesFound = lngMessagesFound + 1
 
                         lngSpamCount = getRegSetting("SpamFound")
                         lngSpamCount = lngSpamCount + 1
@@ -558,7 +558,7 @@ Public Class Cleanser
 
             ' The first argument is always 0 here, because lngCnt is never incremented. The second
             ' is 1 when the item was junk, otherwise 0.
-            CallBackMethod.Invoke(lngCnt, lngError)
+            CallBackMethod.Invoke(lngCnt, lngMessagesFound)
 
             Try
                 DisposeObject(oItem)
