@@ -335,9 +335,9 @@ Public Class Cleanser
             strFolders = getRegSetting("AutoFolders")
             If strFolders = "" Then
                 Try
-                    mobjDefaultFolder = objNamespace.GetDefaultFolder(6)
+                    mobjDefaultFolder = objNamespace.GetDefaultFolder(Outlook9.OlDefaultFolders.olFolderInbox)
                 Catch
-                    mobjDefaultFolder = objNamespace.GetDefaultFolder(6)
+                    mobjDefaultFolder = objNamespace.GetDefaultFolder(Outlook9.OlDefaultFolders.olFolderInbox)
                 End Try
 
                 cleanseData()
@@ -355,7 +355,7 @@ Public Class Cleanser
                         mobjDefaultFolder = objNamespace.GetFolderFromID(strIDs(1))
                     Catch
                         ' If the ID lookup fails, that entry scans the default folder instead.
-                        mobjDefaultFolder = objNamespace.GetDefaultFolder(6)
+                        mobjDefaultFolder = objNamespace.GetDefaultFolder(Outlook9.OlDefaultFolders.olFolderInbox)
                     End Try
                     objSpamFolder = objSpam
                     cleanseData()

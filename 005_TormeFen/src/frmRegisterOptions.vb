@@ -68,10 +68,10 @@ Partial Public Class frmRegisterOptions
             Dim objEmail As Object
             ' The Maximum comes from a separate read of the folder's Items. It can differ from the
             ' count walked below, which is why the progress step is capped.
-            prgImport.Maximum = objOutlook.Session.GetDefaultFolder(10).Items.Count
+            prgImport.Maximum = objOutlook.Session.GetDefaultFolder(Outlook9.OlDefaultFolders.olFolderContacts).Items.Count
             prgImport.Visible = True
             lblStatus.Text = "Importing Outlook Contacts from Address Book"
-            items = objOutlook.Session.GetDefaultFolder(10).Items
+            items = objOutlook.Session.GetDefaultFolder(Outlook9.OlDefaultFolders.olFolderContacts).Items
             For Each objItem In items
 
                 objSafeItem = CreateObject("Redemption.SafeContactItem")
@@ -175,7 +175,7 @@ Partial Public Class frmRegisterOptions
             objMapi = CreateObject("Redemption.MAPIUtils")
 
             objNameSpace = objOutlook.Session
-            intSentCount = objNameSpace.GetDefaultFolder(5).Items.Count
+            intSentCount = objNameSpace.GetDefaultFolder(Outlook9.OlDefaultFolders.olFolderSentMail).Items.Count
             prgImport.Maximum = intSentCount
             prgImport.Visible = True
             lblStatus.Text = "Importing Email Addresses from Sent Items"
@@ -184,7 +184,7 @@ Partial Public Class frmRegisterOptions
             ' recipient.
             For i = 1 To intSentCount
                 objSafeMail = CreateObject("Redemption.SafeMailItem")
-                objSafeMail.Item = objNameSpace.GetDefaultFolder(5).Items(i)
+                objSafeMail.Item = objNameSpace.GetDefaultFolder(Outlook9.OlDefaultFolders.olFolderSentMail).Items(i)
                 lngUBound = objSafeMail.Recipients.Count
                 For k = 1 To lngUBound
                     lngRead = 1077805086
