@@ -62,7 +62,7 @@ Public Class Connect
             sProgID = CStr(oProgID)
             ' Publishes this object through the host's COMAddIns entry, so outside code can reach
             ' GetAddin.
-            oApp.COMAddIns.Item(sProgID.ToString).Object = Me
+            oApp.COMAddIns.Item(sProgID).Object = Me
             objOut.InitHandler(application, sProgID)
         Catch ex As Exception
             Call DebugWriter("Error Connect_OnConnection", ex.ToString)
