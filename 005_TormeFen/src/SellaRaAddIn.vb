@@ -205,16 +205,14 @@ Partial Public Class SellaRaAddIn
         ' email address from the Active Directory (AD). This will occur automatically for all users
         ' on the network EXCEPT for people who reply to an e-mail in plain text format. In this
         ' circumstance the email address appended at the end is the non OL email address.
-        Dim bJunk As Object
         Dim objSender As Object
         Dim objProp As Object
         Dim objModMailItem As Object
         Try
             objModMailItem = CreateObject("Redemption.SafeMailItem")
-            bJunk = objMsg
             objProp = &HC1F001E
             With objModMailItem
-                .Item = bJunk
+                .Item = objMsg
                 objSender = .Fields(objProp)
             End With
             objModMailItem = Nothing

@@ -105,8 +105,7 @@ Module modFunctions
             objAssembly = System.Reflection.Assembly.GetExecutingAssembly()
             Dim iconStream As Stream = objAssembly.GetManifestResourceStream(strIcon)
             Dim iconStreamReader As New StreamReader(iconStream)
-            Dim iconIcon As New Icon(iconStreamReader.BaseStream)
-            getRawIcon = iconIcon
+            getRawIcon = New Icon(iconStreamReader.BaseStream)
         Catch ex As Exception
             DebugWriter("Error modFunctions_GetIcon", ex.ToString())
         End Try
