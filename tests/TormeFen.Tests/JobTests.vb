@@ -2,7 +2,7 @@ Imports System.Threading
 Imports System.Windows.Forms
 Imports Microsoft.Win32
 
-' One test per job of the add-in, loaded through Connect into the stand-in Outlook.
+' One test per feature of the add-in, loaded through Connect into the stand-in Outlook.
 <Collection("service")>
 Public Class JobTests
     Implements IDisposable

@@ -1,7 +1,7 @@
 Imports System.Data
 Imports Microsoft.Win32
 
-' The rules the jobs rest on.
+' The rules the add-in's features rest on.
 <Collection("service")>
 Public Class RuleTests
     Implements IDisposable
