@@ -597,7 +597,7 @@ Partial Public Class SellaRaAddIn
         ' If KEY AutoFolders = Inbox~Server1~Demo1~Demo2~Demo3~Demo4^entryid^store then add an event for the 
         ' folders specified
         Dim intlp As Integer
-        Dim strMyArray() As String
+        Dim strAutoFolderArray() As String
         Dim strAutoFolders As String
         Dim strFolderArray() As String
 
@@ -610,15 +610,15 @@ Partial Public Class SellaRaAddIn
                 If strAutoFolders = "" Then
                     objNewItems1 = m_olOutlook.GetNamespace("MAPI").GetDefaultFolder(OlDefaultFolders.olFolderInbox).Items
                 Else
-                    strMyArray = strAutoFolders.Split("~"c)
+                    strAutoFolderArray = strAutoFolders.Split("~"c)
                 End If
 
                 ' Any bad entry or unknown entry ID lands here and rebinds slot 1 to the Inbox.
                 ' Slots bound before the failure keep their binding, and later entries are not
                 ' tried.
                 Try
-                    For intlp = 0 To UBound(strMyArray)
-                        strFolderArray = strMyArray(intlp).Split("^"c)
+                    For intlp = 0 To UBound(strAutoFolderArray)
+                        strFolderArray = strAutoFolderArray(intlp).Split("^"c)
                         Select Case intlp
 
                             Case 0

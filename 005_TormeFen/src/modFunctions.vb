@@ -176,7 +176,7 @@ Module modFunctions
     ''' anything fails, it returns the stored EmailAddress setting.
     ''' </summary>
     Public Function getToAddress(ByVal objMsg) As Object
-        Dim f As Object
+        Dim objPR As Object
         Dim h As Integer
         Dim objSafeItem As Object
         Dim objRecip As Object
@@ -193,16 +193,16 @@ Module modFunctions
             For Each objRecip In objSafeItem.Recipients
                 ' Three fields are tried in order, and the first one that isn't Nothing is
                 ' compared against the list.
-                f = &H39FE001E
-                objRecipField = objRecip.fields(f)
+                objPR = &H39FE001E
+                objRecipField = objRecip.fields(objPR)
                 If Not objRecipField Is Nothing Then
                 Else
-                    f = &H403E001E
-                    objRecipField = objRecip.fields(f)
+                    objPR = &H403E001E
+                    objRecipField = objRecip.fields(objPR)
                     If Not objRecipField Is Nothing Then
                     Else
-                        f = &H3003001E
-                        objRecipField = objRecip.fields(f)
+                        objPR = &H3003001E
+                        objRecipField = objRecip.fields(objPR)
                     End If
                 End If
                 If strSecondaryEmailList <> "" Then
@@ -235,21 +235,21 @@ Module modFunctions
     ''' </summary>
     Public Function GetSubjectAndHeaders(ByVal objMsg) As String
         Dim objSafeItem As New Object
-        Dim f As Object
-        Dim c As Object
+        Dim objPRHeaders As Object
+        Dim objPRSubject As Object
         Dim strSubject As String
         Dim strHeader As String
         Dim ret As String
         Try
             objSafeItem = CreateObject("Redemption.SafeMailItem")
-            c = &H37001E
-            f = &H7D001E
+            objPRSubject = &H37001E
+            objPRHeaders = &H7D001E
             objSafeItem.Item = objMsg
-            strSubject = objSafeItem.Fields(c)
+            strSubject = objSafeItem.Fields(objPRSubject)
             If Not IsNothing(strSubject) Then
                 ret = "[Subject:" & strSubject & "]"
             End If
-            strHeader = objSafeItem.Fields(f)
+            strHeader = objSafeItem.Fields(objPRHeaders)
             If Not IsNothing(strHeader) Then
                 ret = ret & "[Headers:" & strHeader & "]"
             End If
@@ -449,10 +449,10 @@ Module modFunctions
         Dim objSafeItem As New Object
         Try
             objSafeItem = CreateObject("Redemption.SafeMailItem")
-            Dim c = &H7D001E
-            Dim f = &H37001E
+            Dim objPRHeaders = &H7D001E
+            Dim objPRSubject = &H37001E
             objSafeItem.Item = objMsg
-            strHeader = objSafeItem.Fields(c)
+            strHeader = objSafeItem.Fields(objPRHeaders)
             strValue = strHeader
             objSafeItem = Nothing
             Dim objMapiUtils As Object
